@@ -4,12 +4,7 @@ using System.Net;
 using System.ComponentModel;
 using System.Collections;
 using System.Collections.Generic;
-using MyMediaPlayer.Net.MediaSources;
-using MyMediaPlayer.Net.MediaSources.GoogleMedia;
-using MyMediaPlayer.Net.MediaSources.FlickrMedia;
-using MyMediaPlayer.Net.MediaSources.Youtube;
 using System.Windows.Forms;
-using Google.GData.Photos;
 using System.IO.IsolatedStorage;
 
 namespace MyMediaPlayer.Net

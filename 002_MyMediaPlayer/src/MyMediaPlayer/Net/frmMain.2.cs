@@ -6,7 +6,7 @@ using System.Linq;
 using System.Windows.Forms;
 using Un4seen.Bass;
 using MyMediaPlayer.Net.Databases;
-using MyMediaPlayer.Net.MyUtils;
+using MyUtils;
 using Playlists;
 using Tagging;
 
@@ -452,7 +452,7 @@ namespace MyMediaPlayer.Net
             this.tabsViews.SelectedTab = this.tabNowPlaying;
         }
 
-        private enum View
+        public enum View
         {
            Details,
            Album,

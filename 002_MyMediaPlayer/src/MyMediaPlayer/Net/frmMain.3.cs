@@ -31,18 +31,13 @@ using System.Data.SqlTypes;
 using System.Web;
 using System.Web.Configuration;
 
-using NETXP.Controls.Bars;
 using NETXP.Controls.Docking;
 
-using Google.GData.Photos;
-using Google.GData.Client;
-using Google.GData.Extensions;
 
 using Un4seen.Bass;
 
 using MyUtils;
 using MyMediaPlayer.Net.Databases;
-using TagReader;
 
 namespace MyMediaPlayer.Net
 {

@@ -1,0 +1,1 @@
+namespace DirectShowLib { public class FilterGraph { } }

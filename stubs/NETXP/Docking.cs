@@ -1,0 +1,1 @@
+namespace NETXP.Controls.Docking { public class TabPage { } }
