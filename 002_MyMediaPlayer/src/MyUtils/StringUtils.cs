@@ -8,7 +8,7 @@ namespace MyUtils
     /// Static path and formatting helpers. Paths may use "\" or "/" and may carry a drive colon or
     /// a URL scheme; most methods return null when a colon is not followed by a separator.
     /// </summary>
-    class StringUtils
+    static class StringUtils
     {
         /// <summary>
         /// Unit sizes used by the time formatters: 86400 = 24 * 3600 and 3600 = 60 * 60.
@@ -1038,12 +1038,17 @@ namespace MyUtils
                 return iNumSecs.ToString("0");
         }
 
+        public static string GetSmallTimeFormat(this int iNumSecs)
+        {
+            return GetSmallTimeFormat((long)iNumSecs);
+        }
+
         /// <summary>
         /// The reverse of GetSmallTimeFormat for "h:mm:ss" (more than 5 characters) and "mm:ss".
         /// The bare-seconds form it writes is not read back, and Convert throws on input that is
         /// not numeric.
         /// </summary>
-        public static long GetFromSmallTimeFormat(string strTime)
+        public static long GetFromSmallTimeFormat(this string strTime)
         {
             long lNumSecs = 0;
 
@@ -1070,7 +1075,7 @@ namespace MyUtils
         /// Wildcard match where "*" matches any run of characters and "?" matches one character.
         /// Case is folded with ToUpper when asked.
         /// </summary>
-        public static bool Match(string strCompare, string strWildcard, bool bCaseInsensitive)
+        public static bool Match(this string strCompare, string strWildcard, bool bCaseInsensitive)
         {
             if (bCaseInsensitive)
             {
@@ -1164,7 +1169,7 @@ namespace MyUtils
                 return iNumBytes.ToString("0 Bytes");
         }
 
-        public static string ConvertRatingToString(int iRating)
+        public static string ConvertRatingToString(this int iRating)
         {
             string strRating = string.Empty;
             for (int i = 0; i < iRating; i++)
