@@ -87,20 +87,15 @@ namespace Tagging
                             // Skips the rest of the handler atom after its 8-byte header.
                             fs.Seek((long)(hdlrAtomLen - 8), SeekOrigin.Current);
 
+                            // ilst header; its items follow
                             uint skip = FileUtils.SwapUInt32(r.ReadUInt32());
                             uint skip2 = r.ReadUInt32();
 
-                            uint skip3 = FileUtils.SwapUInt32(r.ReadUInt32());
-                            uint skip4 = r.ReadUInt32();
+                            // Byte position within udta of the first item: 28 fixed header bytes
+                            // plus the handler atom length.
+                            uint offset = hdlrAtomLen + 28;
 
-                            fs.Seek((long)(skip3 - 8), SeekOrigin.Current);
-
-                            // Byte position within udta of the first item: 36 fixed header bytes
-                            // plus the two skipped atom lengths.
-                            uint offset = hdlrAtomLen + skip3 + 36;
-
-                            // Each item is advanced by its data atom length only, so the loop
-                            // assumes every item holds exactly one data atom.
+                            // Each item is read as holding exactly one data atom.
                             while (offset < atomLen)
                             {
                                 uint ilstAtomLen = FileUtils.SwapUInt32(r.ReadUInt32());
@@ -114,7 +109,7 @@ namespace Tagging
 
                                 // Advanced before the payload is read, so every case below must
                                 // consume exactly the payload length or the stream drifts.
-                                offset += dataAtomLen;
+                                offset += ilstAtomLen;
 
                                 switch (ilstAtomTag.ToLower())
                                 {
@@ -141,13 +136,15 @@ namespace Tagging
                                     case "©gen":
                                         strGenre = new string(r.ReadChars(GetPayloadLength(fs, dataAtomLen)));
                                         break;
-                                    case "trkn": //Track $x of $y
+                                    case "trkn": //Track $x of $y, as 16 bit numbers after 2 empty bytes
                                         iTrackNum = (int)FileUtils.SwapUInt32(r.ReadUInt32());
-                                        iNumTracks = (int)FileUtils.SwapUInt32(r.ReadUInt32());
+                                        iNumTracks = FileUtils.SwapUInt16(r.ReadUInt16());
+                                        fs.Seek(dataAtomLen - 16 - 6, SeekOrigin.Current);
                                         break;
                                     case "disk": //Disk $x of $y
                                         iDiscNum = (int)FileUtils.SwapUInt32(r.ReadUInt32());
-                                        iNumDiscs = (int)FileUtils.SwapUInt32(r.ReadUInt32());
+                                        iNumDiscs = FileUtils.SwapUInt16(r.ReadUInt16());
+                                        fs.Seek(dataAtomLen - 16 - 6, SeekOrigin.Current);
                                         break;
                                     case "©wrt":
                                         strComposer = new string(r.ReadChars(GetPayloadLength(fs, dataAtomLen)));
