@@ -111,15 +111,14 @@ namespace Tagging
 				// read all the blocks
 				while ( fs.Position < fs.Length )
 				{
-					// The top bit of this header byte marks the last metadata block and is not
-					// masked, so a last-block VorbisComment (type 4 with that bit set) falls
-					// through to the default case and is skipped.
+					// The top bit of this header byte marks the last metadata block; it is
+					// masked off below, so a last-block VorbisComment is still read.
 					byte blockType = br.ReadByte();
 					// The block length is a 24-bit big-endian value, unlike the little-endian
 					// 32-bit lengths inside the comment block.
 					uint blockLength = FileUtils.ReadUInt24( fs );
 
-					switch ( (BlockTypes)blockType )
+					switch ( (BlockTypes)(blockType & 0x7F) )
 					{
 						case BlockTypes.VorbisComment:
 							{
