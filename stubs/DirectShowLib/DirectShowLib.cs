@@ -1,1 +1,0 @@
-namespace DirectShowLib { public class FilterGraph { } }
