@@ -134,6 +134,7 @@ Public Class SimplePermissionGrantingDialog
 
         ' This call is required by the designer.
         InitializeComponent()
+        If auth IsNot Nothing Then m_authdata = auth
 
     End Sub
 
