@@ -1,0 +1,92 @@
+Imports System.Net
+Imports LastFmLib.API10.TypeClasses
+Imports LastFmLib.API20
+Imports LastFmLib.API20.Types
+Imports LastFmLib.General
+Imports LastFmLib.General.LastFmMethods
+
+<Collection("LastFmServer")>
+Public Class RadioTests
+
+    Public Sub New(ByVal server As ServerFixture)
+    End Sub
+
+    ''' <summary>
+    ''' Reads the stream and checks it holds WAV audio.
+    ''' </summary>
+    Private Shared Sub AssertWavStream(ByVal resp As HttpWebResponse)
+        Assert.NotNull(resp)
+        Using resp
+            Using sr As New BinaryReader(resp.GetResponseStream)
+                Dim bHeader As Byte() = sr.ReadBytes(44)
+                Assert.Equal("RIFF", Text.Encoding.ASCII.GetString(bHeader, 0, 4))
+                Assert.Equal("WAVE", Text.Encoding.ASCII.GetString(bHeader, 8, 4))
+                Assert.True(sr.ReadBytes(1000).Length = 1000)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Client20TunesArtistStationAndStreams()
+        Dim session As Session = New LastFmAuthMethods().GetMobileSession("bob", New MD5Hash("bob-pw"))
+        Dim client As RadioClient20 = RadioClient20.Create(session)
+        Dim changed As New List(Of PlaylistTrack)
+        AddHandler client.TrackChanged, Sub(ByRef t As PlaylistTrack) changed.Add(t)
+
+        Assert.Equal("The Lantern Keepers Similar Artists", client.ChangeStation(StationUrlBuilder.GetArtistStation("The Lantern Keepers")).Name)
+        Assert.True(client.FetchPlaylist())
+        Dim first As PlaylistTrack = client.NextTrack()
+        Assert.Equal("Harbour Lights", first.Title)
+        Assert.Equal("The Lantern Keepers", first.Artist)
+        Dim second As PlaylistTrack = client.NextTrack()
+        Assert.Equal({first, second}, changed)
+        Assert.Same(second, client.Playlist.CurrentTrack)
+        AssertWavStream(client.GetTrackStream())
+    End Sub
+
+    <Fact>
+    Public Sub Client10LogsInTunesStreamsAndNamesTheTrack()
+        Dim client As RadioClient = RadioClient.Create(New LastFmUser("carol", New MD5Hash("carol-pw")))
+        Assert.True(client.Login())
+        Assert.Equal("jazz Tag Radio", client.ChangeStation(New StationUrl(StationUrlBuilder.GetGlobalTagStation("jazz"))).Name)
+        Assert.True(client.FetchPlaylist())
+        Assert.Equal(5, client.Playlist.GetTrackList.Count)
+        ' GetTrackStream steps to the first track itself.
+        AssertWavStream(client.GetTrackStream())
+        Dim track As PlaylistTrack = client.Playlist.CurrentTrack
+        Assert.Equal("Ben Okafor Trio", track.Artist)
+        Dim meta As MetaData = client.GetCurrentlyPlayingTrackMetaData()
+        Assert.Equal(track.Title, meta.Track)
+        Assert.Equal(track.Artist, meta.Artist)
+    End Sub
+
+    <Fact>
+    Public Sub Client10LoginAndCreateFailures()
+        Assert.False(RadioClient.Create(New LastFmUser("carol", New MD5Hash("wrong"))).Login())
+        Assert.Throws(Of NullReferenceException)(Sub() RadioClient.Create(Nothing))
+        Assert.Throws(Of ArgumentException)(Sub() RadioClient.Create(New LastFmUser("carol", Nothing)))
+    End Sub
+
+    <Fact>
+    Public Sub BuiltStationUrlsTuneTheirTracks()
+        Dim radio As New LastFmRadioMethods
+        radio.Session = New LastFmAuthMethods().GetMobileSession("alice", New MD5Hash("alice-pw"))
+
+        radio.Tune(StationUrlBuilder.GetUserCollectionStation("alice"))
+        Assert.Equal("Harbour Lights", radio.GetPlaylist().NextTrack.Title)
+        radio.Tune(StationUrlBuilder.GetUserTagStation("bob", "late night"))
+        Assert.Equal("Quiet Engines", radio.GetPlaylist().NextTrack.Artist)
+
+        Dim empty As New Radio.RadioTune(StationUrlBuilder.GetGlobalTagStation("polka"), "")
+        empty.AuthData = Settings20.AuthData
+        empty.Session = radio.Session
+        empty.Start()
+        Assert.Equal(20, empty.ErrorCode)
+
+        Assert.Equal("lastfm://artist/Mira Sol/similar", StationUrlBuilder.GetArtistStation("Mira Sol").ToString)
+        Assert.True(StationUrlBuilder.IsWellFormedLastfmUri(StationUrlBuilder.GetGlobalTagStation("jazz").ToString))
+        Assert.False(StationUrlBuilder.IsWellFormedLastfmUri("http://www.last.fm/listen/globaltags/jazz"))
+        Assert.False(StationUrlBuilder.IsWellFormedLastfmUri(Nothing))
+    End Sub
+
+End Class

@@ -1,0 +1,97 @@
+// Stand-in radio state of the Last.fm service: the station each session tuned (an API 2.0 session
+// key or an API 1.0 radio session of the handshake), the catalogue tracks that station plays, and
+// the tracks handed out in playlists, whose stream id is their place in RadioStreams.
+using System;
+using System.Collections.Generic;
+using System.Linq;
+
+namespace LastFmServer
+{
+    /// <summary>A session's radio: the tuned station, its tracks, the next one to hand out.</summary>
+    public class RadioSession
+    {
+        public string Key, User;
+        public string StationType, StationName, StationPath;
+        public List<Track> Tracks;
+        public int Next;
+        /// <summary>The track whose stream the session fetched last.</summary>
+        public Track Streamed;
+    }
+
+    public partial class Data
+    {
+        public List<RadioSession> RadioSessions = new List<RadioSession>();
+        /// <summary>The tracks handed out in playlists; the index is the stream id.</summary>
+        public List<Track> RadioStreams = new List<Track>();
+
+        public RadioSession FindRadioSession(string strKey)
+        {
+            return RadioSessions.FirstOrDefault(r => r.Key == strKey);
+        }
+
+        /// <summary>Tunes the session to a lastfm:// station of the kinds LastFmLib's StationUrlBuilder makes:
+        /// globaltags/TAG, artist/ARTIST/similar, user/USER/personal, usertags/USER/TAG.
+        /// Error 25 for another station, 20 when the station has no tracks; the session keeps its station then.</summary>
+        public void Tune(RadioSession rs, string strStation)
+        {
+            string[] parts = strStation.StartsWith("lastfm://") ? strStation.Substring(9).Split('/').Select(Uri.UnescapeDataString).ToArray() : new string[0];
+            string strKind = parts.Length > 0 ? parts[0] : "";
+            IEnumerable<Track> tracks;
+            string strType, strName;
+            if (strKind == "globaltags" && parts.Length == 2)
+            {
+                strType = "tag";
+                strName = parts[1] + " Tag Radio";
+                tracks = Tracks.Where(t => HasTag(t.Tags, parts[1], null) || HasTag(t.Artist.Tags, parts[1], null));
+            }
+            else if (strKind == "artist" && parts.Length == 3 && parts[2] == "similar")
+            {
+                // The artist's own tracks, then those of the artists that share one of its global tags.
+                Artist artist = FindArtist(parts[1]);
+                strType = "artist";
+                strName = parts[1] + " Similar Artists";
+                tracks = artist == null ? Enumerable.Empty<Track>() : artist.Tracks.Concat(Artists.Where(a => a != artist && a.Tags.Any(t => t.User == null && HasTag(artist.Tags, t.Name, null))).SelectMany(a => a.Tracks));
+            }
+            else if (strKind == "user" && parts.Length == 3 && parts[2] == "personal")
+            {
+                User user = FindUser(parts[1]);
+                strType = "user";
+                strName = parts[1] + "'s Library";
+                tracks = user == null ? Enumerable.Empty<Track>() : user.Plays.Where(p => p.Track != null).OrderByDescending(p => p.Count).Select(p => p.Track);
+            }
+            else if (strKind == "usertags" && parts.Length == 3)
+            {
+                strType = "usertags";
+                strName = parts[1] + "'s " + parts[2] + " Radio";
+                tracks = Tracks.Where(t => HasTag(t.Tags, parts[2], parts[1]) || (t.Album != null && HasTag(t.Album.Tags, parts[2], parts[1])) || HasTag(t.Artist.Tags, parts[2], parts[1]));
+            }
+            else throw new LfmException(25, "Radio Not Found - Radio station not found");
+
+            List<Track> lstTracks = tracks.ToList();
+            if (lstTracks.Count == 0) throw new LfmException(20, "Not Enough Content - There is not enough content to play this station");
+            rs.StationType = strType;
+            rs.StationName = strName;
+            rs.StationPath = string.Join("/", parts.Select(Uri.EscapeDataString));
+            rs.Tracks = lstTracks;
+            rs.Next = 0;
+        }
+
+        static bool HasTag(List<TagRef> lstTags, string strName, string strUser)
+        {
+            return lstTags.Any(t => string.Equals(t.Name, strName, StringComparison.OrdinalIgnoreCase) && string.Equals(t.User, strUser, StringComparison.OrdinalIgnoreCase));
+        }
+
+        /// <summary>Hands out the station's next tracks (five at most, going round) and returns their stream ids.</summary>
+        public List<int> HandOut(RadioSession rs)
+        {
+            List<int> lstIds = new List<int>();
+            for (int i = 0; i < Math.Min(5, rs.Tracks.Count); i++)
+            {
+                RadioStreams.Add(rs.Tracks[rs.Next]);
+                lstIds.Add(RadioStreams.Count - 1);
+                rs.Next = (rs.Next + 1) % rs.Tracks.Count;
+            }
+            return lstIds;
+        }
+    }
+}
