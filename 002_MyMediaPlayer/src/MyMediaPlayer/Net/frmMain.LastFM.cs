@@ -1,0 +1,35 @@
+using System;
+using System.Windows.Forms;
+
+namespace MyMediaPlayer.Net
+{
+    public partial class frmMain : Form
+    {
+        #region "Last.fm"
+        /// <summary>
+        /// Switching scrobbling on signs in to Last.fm unless already signed in. A failed or
+        /// cancelled sign-in leaves lastFM null, so nothing is submitted.
+        /// </summary>
+        private void enableAudioscrobblingToolStripMenuItem_CheckedChanged(object sender, EventArgs e)
+        {
+            if ((this.enableAudioscrobblingToolStripMenuItem.Checked == true) && (this.lastFM == null))
+                this.LastFMSignIn();
+        }
+
+        /// <summary>
+        /// Called from the form's Load: signs in at start when the options ask for it.
+        /// </summary>
+        private void LastFMAutoLogin()
+        {
+            if (this.opts.LastFMAutoLogin == true)
+                this.LastFMSignIn();
+        }
+
+        private void LastFMSignIn()
+        {
+            LastFM.LoadSettings();
+            this.lastFM = LastFM.SignIn(this.opts, this);
+        }
+        #endregion
+    }
+}
