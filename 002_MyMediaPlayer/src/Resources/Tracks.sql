@@ -1,0 +1,33 @@
+-- Schema of the media library (SQLite), applied by TrackDataClassesDataContext when the
+-- database file is new. The columns are those of Track and of the Get*Result classes.
+CREATE TABLE Tracks (
+	TrackID INTEGER NOT NULL PRIMARY KEY,
+	Artist NVARCHAR(1000),
+	Album NVARCHAR(1000),
+	Title NVARCHAR(1000),
+	AlbumArtist NVARCHAR(1000),
+	TrackNum INT,
+	NumTracks INT,
+	DiscNum INT,
+	NumDiscs INT,
+	Genre NVARCHAR(50),
+	Year INT,
+	Comments NTEXT,
+	Composer NVARCHAR(1000),
+	OriginalArtist NVARCHAR(1000),
+	Copyright NVARCHAR(1000),
+	URL NVARCHAR(1000),
+	EncodedBy NVARCHAR(1000),
+	BPM INT,
+	Publisher NVARCHAR(1000),
+	Description NTEXT,
+	CoverArtPath NVARCHAR(1000),
+	ArtistArtPath NVARCHAR(1000),
+	TrackArtPath NVARCHAR(1000),
+	Lyrics NTEXT,
+	NumPlayed INT,
+	Duration INT,
+	Rating INT,
+	DateAdded DATETIME,
+	Filename NVARCHAR(1000)
+);
