@@ -609,6 +609,7 @@ namespace MyMediaPlayer.Net
 				
 				iLibraryLastSelectedIndex = -1;
 			}
+			UpdateLibrarySelectionRange();
 		}
 		private void lstLibrary_ItemSelectionChanged(Object sender, ListViewItemSelectionChangedEventArgs e)
 		{
@@ -616,6 +617,7 @@ namespace MyMediaPlayer.Net
 			// was; a range deselection resets it.
 			if (e.IsSelected == true)
 				iLibraryLastSelectedIndex = e.ItemIndex;
+			UpdateLibrarySelectionRange();
 		}
 		private void lstLibrary_KeyDown(object sender, System.Windows.Forms.KeyEventArgs e)
 		{
@@ -651,7 +653,8 @@ namespace MyMediaPlayer.Net
 			switch (e.KeyCode)
 			{
 				case Keys.Return:
-					// no cache is used for the search mode
+					// the cached rows belong to the previous search
+					this.lstLibraryCache = null;
 					TrackDataClassesDataContext dbTrackable = new TrackDataClassesDataContext();
 					// Changing the search only resizes the virtual list. The rows themselves are
 					// then fetched on demand with the same search text.
@@ -659,6 +662,8 @@ namespace MyMediaPlayer.Net
 					// SingleOrDefault returns null when the procedure yields no row, and the next
 					// line would then throw.
 					this.lstLibrary.VirtualListSize = Convert.ToInt32(qCount.TotalTracks);
+					// a list of the same size is not redrawn by itself
+					this.lstLibrary.Invalidate();
 					
 					break;
 			}
@@ -727,19 +732,19 @@ namespace MyMediaPlayer.Net
 				if (iLibrarySelectionStartIndex >= 0 && iLibrarySelectionEndIndex >= 0)
 				{
 					startIndex = iLibrarySelectionStartIndex;
-					// A range end gets an extra +1 on top of the 1-based shift. Example: rows 5..7
-					// become GetTracks(6, 9), one row past the selection, while the single-row
-					// case asks for exactly one. GetTracks takes no search text, unlike
-					// GetTracksFiltered.
-					endIndex = iLibrarySelectionEndIndex + 1;
+					// The 1-based call asks for exactly the selected rows, numbered as the list
+					// shows them under the search text. Example: rows 5..7 become
+					// GetTracksFiltered(6, 8, search).
+					endIndex = iLibrarySelectionEndIndex;
 				}
 
 				TrackDataClassesDataContext dbTemp = new TrackDataClassesDataContext();
-				ISingleResult<GetTracksResult> trackables = dbTemp.GetTracks(
+				ISingleResult<GetTracksFilteredResult> trackables = dbTemp.GetTracksFiltered(
 					startIndex + 1,
-					endIndex + 1
+					endIndex + 1,
+					this.txtLibrarySearch.Text
 				);
-				foreach (GetTracksResult trackable in trackables)
+				foreach (GetTracksFilteredResult trackable in trackables)
 					AddFileToNowPlaying(trackable.Filename);
 
 				this.tabsViews.SelectedTab = this.tabNowPlaying;
@@ -764,15 +769,16 @@ namespace MyMediaPlayer.Net
 				{
 					startIndex = iLibrarySelectionStartIndex;
 					// Same bounds rule as the Play handler, so enqueue and play add the same rows.
-					endIndex = iLibrarySelectionEndIndex + 1;
+					endIndex = iLibrarySelectionEndIndex;
 				}
 
 				TrackDataClassesDataContext dbTemp = new TrackDataClassesDataContext();
-				ISingleResult<GetTracksResult> trackables = dbTemp.GetTracks(
+				ISingleResult<GetTracksFilteredResult> trackables = dbTemp.GetTracksFiltered(
 					startIndex + 1,
-					endIndex + 1
+					endIndex + 1,
+					this.txtLibrarySearch.Text
 				);
-				foreach (GetTracksResult trackable in trackables)
+				foreach (GetTracksFilteredResult trackable in trackables)
 				    AddFileToNowPlaying(trackable.Filename);
 
 				this.tabsViews.SelectedTab = this.tabNowPlaying;
@@ -793,17 +799,18 @@ namespace MyMediaPlayer.Net
 						// Same range computation as Play and Enqueue. The rows come from the
 						// database, not from ListView items, because a virtual list only
 						// materializes visible rows.
-						endIndex = iLibrarySelectionEndIndex + 1;
+						endIndex = iLibrarySelectionEndIndex;
 					}
 					
 					List<string> filenames = new List<string>();
 					
 					TrackDataClassesDataContext dbTemp = new TrackDataClassesDataContext();
-					ISingleResult<GetTracksResult> trackables = dbTemp.GetTracks(
+					ISingleResult<GetTracksFilteredResult> trackables = dbTemp.GetTracksFiltered(
 						startIndex + 1,
-						endIndex + 1
+						endIndex + 1,
+						this.txtLibrarySearch.Text
 					);
-					foreach (GetTracksResult trackable in trackables)
+					foreach (GetTracksFilteredResult trackable in trackables)
 					    filenames.Add(trackable.Filename);
 
 					frmCopyFiles frmCopyFilesTemp = new frmCopyFiles(filenames, this.dlgCopyToFolder.SelectedPath);
@@ -823,17 +830,18 @@ namespace MyMediaPlayer.Net
 					if (iLibrarySelectionStartIndex >= 0 && iLibrarySelectionEndIndex >= 0)
 					{
 						startIndex = iLibrarySelectionStartIndex;
-						endIndex = iLibrarySelectionEndIndex + 1;
+						endIndex = iLibrarySelectionEndIndex;
 					}
 					
 					List<string> filenames = new List<string>();
 					
 					TrackDataClassesDataContext dbTemp = new TrackDataClassesDataContext();
-					ISingleResult<GetTracksResult> trackables = dbTemp.GetTracks(
+					ISingleResult<GetTracksFilteredResult> trackables = dbTemp.GetTracksFiltered(
 						startIndex + 1,
-						endIndex + 1
+						endIndex + 1,
+						this.txtLibrarySearch.Text
 					);
-					foreach (GetTracksResult trackable in trackables)
+					foreach (GetTracksFilteredResult trackable in trackables)
 					    filenames.Add(trackable.Filename);
 
 					frmMoveFiles frmMoveFilesTemp = new frmMoveFiles(filenames, this.dlgCopyToFolder.SelectedPath);
