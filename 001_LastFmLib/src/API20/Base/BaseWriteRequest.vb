@@ -1,0 +1,35 @@
+Namespace API20.Base
+
+    ''' <summary>
+    ''' A call that changes data for the session's user: signed, with the session key, sent as POST.
+    ''' Result is True when the service answered ok.
+    ''' </summary>
+    Public MustInherit Class BaseWriteRequest
+        Inherits BaseRequest(Of Boolean)
+
+        Protected Overrides ReadOnly Property RequiresSession As Boolean
+            Get
+                Return True
+            End Get
+        End Property
+
+        Protected Overrides ReadOnly Property IsWriteRequest As Boolean
+            Get
+                Return True
+            End Get
+        End Property
+
+        Protected Overrides Sub ParseResult(ByVal lfm As XElement)
+            m_result = True
+        End Sub
+
+        ''' <summary>
+        ''' Adds a list parameter (tags, recipients) as comma separated text; Nothing is left out.
+        ''' </summary>
+        Protected Sub AddListParam(ByVal name As String, ByVal values As IEnumerable(Of String))
+            If values IsNot Nothing Then AddParam(name, String.Join(",", values))
+        End Sub
+
+    End Class
+
+End Namespace
