@@ -5,7 +5,21 @@ Namespace API20.Base
     ''' Result is True when the service answered ok.
     ''' </summary>
     Public MustInherit Class BaseWriteRequest
-        Inherits BaseRequest(Of Boolean)
+        Inherits NamedRequest(Of Boolean)
+
+        ''' <summary>
+        ''' For a subclass that overrides MethodName.
+        ''' </summary>
+        Protected Sub New()
+            Me.New(Nothing)
+        End Sub
+
+        ''' <summary>
+        ''' A write call of the method named, e.g. "artist.addTags".
+        ''' </summary>
+        Protected Sub New(ByVal method As String)
+            MyBase.New(method, Function(x) True)
+        End Sub
 
         Protected Overrides ReadOnly Property RequiresSession As Boolean
             Get
@@ -18,10 +32,6 @@ Namespace API20.Base
                 Return True
             End Get
         End Property
-
-        Protected Overrides Sub ParseResult(ByVal lfm As XElement)
-            m_result = True
-        End Sub
 
         ''' <summary>
         ''' Adds a list parameter (tags, recipients) as comma separated text; Nothing is left out.
