@@ -1,0 +1,31 @@
+Namespace API20.Geo
+
+    ''' <summary>
+    ''' geo.getEvents: the events in a place (a city or country name) or around a point (X latitude,
+    ''' Y longitude), within distance km; one page of them.
+    ''' </summary>
+    Public Class GeoGetEvents
+        Inherits Base.BaseListRequest(Of Types.MusicEvent)
+
+        Public Sub New(ByVal location As String, ByVal distance As Integer, ByVal page As Integer)
+            MyBase.New(Function(x) New Types.MusicEvent(x))
+            AddParam("location", location)
+            AddParam("distance", distance)
+            AddParam("page", page)
+        End Sub
+
+        Public Sub New(ByVal geoPoint As PointF, ByVal distance As Integer, ByVal page As Integer)
+            Me.New("", distance, page)
+            AddParam("lat", geoPoint.X.ToString(Globalization.CultureInfo.InvariantCulture))
+            AddParam("long", geoPoint.Y.ToString(Globalization.CultureInfo.InvariantCulture))
+        End Sub
+
+        Protected Overrides ReadOnly Property MethodName As String
+            Get
+                Return "geo.getEvents"
+            End Get
+        End Property
+
+    End Class
+
+End Namespace

@@ -1,0 +1,21 @@
+Namespace API20.Groups
+
+    ''' <summary>
+    ''' group.getWeeklyArtistChart: the artists the group's members played in a week, first the most played.
+    ''' </summary>
+    Public Class GroupGetWeeklyArtistChart
+        Inherits GroupChartRequest(Of Types.ArtistInfo)
+
+        Public Sub New(ByVal group As String, ByVal chartInfo As Types.ChartInfo)
+            MyBase.New(group, chartInfo, Function(x) New Types.ArtistInfo(x))
+        End Sub
+
+        Protected Overrides ReadOnly Property MethodName As String
+            Get
+                Return "group.getWeeklyArtistChart"
+            End Get
+        End Property
+
+    End Class
+
+End Namespace

@@ -1,0 +1,21 @@
+Namespace API20.Groups
+
+    ''' <summary>
+    ''' group.getWeeklyTrackChart: the tracks the group's members played in a week, first the most played.
+    ''' </summary>
+    Public Class GroupGetWeeklyTrackChart
+        Inherits GroupChartRequest(Of Types.Track)
+
+        Public Sub New(ByVal group As String, ByVal chartInfo As Types.ChartInfo)
+            MyBase.New(group, chartInfo, Function(x) New Types.Track(x))
+        End Sub
+
+        Protected Overrides ReadOnly Property MethodName As String
+            Get
+                Return "group.getWeeklyTrackChart"
+            End Get
+        End Property
+
+    End Class
+
+End Namespace
