@@ -57,10 +57,10 @@ Public Class MusicCallsTests
         Assert.Equal({"electronic", "ambient", "instrumental", "late night"}, artists.GetTopTags("Quiet Engines").Select(Function(t) t.Name))
 
         Dim events As List(Of MusicEvent) = artists.GetEvents("The Lantern Keepers")
-        Assert.Equal({1001, 1002}, events.Select(Function(e) e.Id))
-        Assert.Equal("Bristol", events(0).City)
+        Assert.Equal({1001, 1005}, events.Select(Function(e) e.Id))
+        Assert.Equal("Berlin", events(0).City)
         Assert.Equal(1, events(0).Attendance)
-        Assert.Equal(51.4545F, events(0).GeoPoint.X)
+        Assert.Equal(52.4862F, events(0).GeoPoint.X)
 
         Dim images As ArtistImagesResult = artists.GetImages("The Lantern Keepers", 2, 2)
         Assert.Equal(3, images.Total)

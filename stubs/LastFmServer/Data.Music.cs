@@ -1,7 +1,7 @@
 // Stand-in data of the Last.fm web service, part 2: what the album, artist, tag and track calls
-// (and the event calls) keep beyond the catalogue of Data.cs: biographies, artist pictures,
-// events with their attendance, shouts, loved and banned tracks, and shares. Seeded from the
-// "music extras" block of seed.xml; write calls add to it.
+// keep beyond the catalogue of Data.cs: biographies, artist pictures, shouts on artists, loved and
+// banned tracks, and shares (events are in Data.Social.cs). Seeded from the "music extras" block
+// of seed.xml; write calls add to it.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -27,23 +27,10 @@ namespace LastFmServer
         public int ThumbsUp, ThumbsDown;
     }
 
-    /// <summary>An event: its artists (the first is the headliner), venue and place, start and attendance (user to status 0 attending, 1 maybe, 2 not).</summary>
-    public class Event
+    /// <summary>A shout of a user on an artist's page.</summary>
+    public class Shout : ShoutPost
     {
-        public int Id;
-        public string Title, Venue, City, Country, Description;
-        public double Lat, Long;
-        public DateTime Start;
-        public List<Artist> Artists = new List<Artist>();
-        public Dictionary<string, int> Attendance = new Dictionary<string, int>(StringComparer.OrdinalIgnoreCase);
-    }
-
-    /// <summary>A shout of a user on an artist's page or in an event's shoutbox (On is the Artist or Event).</summary>
-    public class Shout
-    {
-        public object On;
-        public string Author, Body;
-        public DateTime Date;
+        public Artist Artist;
     }
 
     /// <summary>A track a user loved or banned.</summary>
@@ -66,7 +53,6 @@ namespace LastFmServer
     {
         public List<Bio> Bios = new List<Bio>();
         public List<ArtistPicture> Pictures = new List<ArtistPicture>();
-        public List<Event> Events = new List<Event>();
         public List<Shout> Shouts = new List<Shout>();
         public List<TrackMark> Loved = new List<TrackMark>();
         public List<TrackMark> Banned = new List<TrackMark>();
@@ -79,21 +65,8 @@ namespace LastFmServer
                 data.Bios.Add(new Bio { Artist = data.FindArtist((string)x.Attribute("artist")), Lang = (string)x.Attribute("lang"), Text = x.Value.Trim() });
             foreach (XElement x in xSeed.Elements("picture"))
                 data.Pictures.Add(new ArtistPicture { Id = data.Pictures.Count + 1, Artist = data.FindArtist((string)x.Attribute("artist")), Title = (string)x.Attribute("title"), Owner = (string)x.Attribute("owner"), Format = (string)x.Attribute("format"), Added = (DateTime)x.Attribute("added"), ThumbsUp = (int)x.Attribute("up"), ThumbsDown = (int)x.Attribute("down") });
-            foreach (XElement x in xSeed.Elements("event"))
-            {
-                Event ev = new Event { Id = (int)x.Attribute("id"), Title = (string)x.Attribute("title"), Venue = (string)x.Attribute("venue"), City = (string)x.Attribute("city"), Country = (string)x.Attribute("country"), Lat = (double)x.Attribute("lat"), Long = (double)x.Attribute("long"), Start = (DateTime)x.Attribute("start"), Description = (string)x.Element("description") };
-                ev.Artists.AddRange(((string)x.Attribute("artists")).Split(';').Select(data.FindArtist));
-                foreach (XElement xAttendee in x.Elements("attendee"))
-                    ev.Attendance[(string)xAttendee.Attribute("user")] = (int)xAttendee.Attribute("status");
-                data.Events.Add(ev);
-            }
             foreach (XElement x in xSeed.Elements("shout"))
-                data.Shouts.Add(new Shout { On = x.Attribute("event") != null ? (object)data.FindEvent((int)x.Attribute("event")) : data.FindArtist((string)x.Attribute("artist")), Author = (string)x.Attribute("author"), Body = x.Value, Date = (DateTime)x.Attribute("date") });
-        }
-
-        public Event FindEvent(int iId)
-        {
-            return Events.FirstOrDefault(e => e.Id == iId);
+                data.Shouts.Add(new Shout { Artist = data.FindArtist((string)x.Attribute("artist")), Author = (string)x.Attribute("author"), Body = x.Value, Date = (DateTime)x.Attribute("date") });
         }
 
         /// <summary>All albums and tracks of the catalogue with the artists: everything that carries tags.</summary>

@@ -46,7 +46,7 @@ namespace LastFmServer
         [Method("artist.shout", NeedsSession = true, Write = true)]
         static object ArtistShout(Call call)
         {
-            call.Data.Shouts.Add(new Shout { On = ArtistOf(call), Author = call.User.Name, Body = call.Required("message"), Date = DateTime.Now });
+            call.Data.Shouts.Add(new Shout { Artist = ArtistOf(call), Author = call.User.Name, Body = call.Required("message"), Date = DateTime.Now });
             return null;
         }
 
@@ -80,7 +80,7 @@ namespace LastFmServer
         static object ArtistGetEvents(Call call)
         {
             Artist artist = ArtistOf(call);
-            List<Event> lstEvents = call.Data.Events.Where(e => e.Artists.Contains(artist)).OrderBy(e => e.Start).ToList();
+            List<MusicEvent> lstEvents = call.Data.Events.Where(e => e.Artists.Contains(artist.Name)).OrderBy(e => e.Start).ToList();
             return new XElement("events", new XAttribute("artist", artist.Name), new XAttribute("total", lstEvents.Count), lstEvents.Select(e => EventElement(call, e)));
         }
 
@@ -102,13 +102,13 @@ namespace LastFmServer
         static object ArtistGetShouts(Call call)
         {
             Artist artist = ArtistOf(call);
-            return ShoutsElement(call, artist, new XAttribute("artist", artist.Name));
+            return ShoutsElement(call, call.Data.Shouts.Where(s => s.Artist == artist).OrderByDescending(s => s.Date).ToList<ShoutPost>(), new XAttribute("artist", artist.Name));
         }
 
-        /// <summary>A page of the shouts on an artist or event, newest first.</summary>
-        public static XElement ShoutsElement(Call call, object oOn, XAttribute xFor)
+        /// <summary>A page of the shouts (newest first) on an artist or event.</summary>
+        public static XElement ShoutsElement(Call call, IList<ShoutPost> shouts, XAttribute xFor)
         {
-            return PagedElement(call, "shouts", call.Data.Shouts.Where(s => s.On == oOn).OrderByDescending(s => s.Date).ToList(), 50,
+            return PagedElement(call, "shouts", shouts, 50,
                 s => new XElement("shout", new XElement("body", s.Body), new XElement("author", s.Author), new XElement("date", Data.Date(s.Date))), xFor);
         }
 

@@ -2,37 +2,16 @@
 // event.attend (the session's user's status), event.getShouts and event.shout (the shoutbox),
 // event.share (to known users or e-mail addresses). Writes need a session.
 using System;
-using System.Linq;
 using System.Xml.Linq;
 
 namespace LastFmServer
 {
     public static partial class Handlers
     {
-        static readonly XNamespace geoPos = "http://www.w3.org/2003/01/geo/wgs84_pos#";
-
         [Method("event.getInfo")]
         static object EventGetInfo(Call call)
         {
-            return EventXml(call, call.Data.FindEvent(call.Required("event")));
-        }
-
-        /// <summary>An event element; attendance counts the users attending (status 0).</summary>
-        static XElement EventXml(Call call, MusicEvent ev)
-        {
-            return new XElement("event",
-                new XElement("id", ev.Id),
-                new XElement("title", ev.Title),
-                new XElement("artists", ev.Artists.Select(a => new XElement("artist", a)), new XElement("headliner", ev.Headliner)),
-                new XElement("venue",
-                    new XElement("name", ev.Venue),
-                    new XElement("location", new XElement("city", ev.City), new XElement("country", ev.Country),
-                        new XElement(geoPos + "point", new XAttribute(XNamespace.Xmlns + "geo", geoPos), new XElement(geoPos + "lat", ev.Lat), new XElement(geoPos + "long", ev.Long)))),
-                new XElement("startDate", SocialXml.Date(ev.Start)),
-                new XElement("description", ev.Description),
-                new XElement("attendance", ev.Attendance.Values.Count(s => s == 0)),
-                new XElement("reviews", 0),
-                new XElement("url", SocialXml.Url(call, "event", ev.Id.ToString())));
+            return EventElement(call, call.Data.FindEvent(call.Required("event")));
         }
 
         [Method("event.attend", NeedsSession = true, Write = true)]
@@ -50,8 +29,7 @@ namespace LastFmServer
         static object EventGetShouts(Call call)
         {
             MusicEvent ev = call.Data.FindEvent(call.Required("event"));
-            return SocialXml.Paged(new XElement("shouts", new XAttribute("event", ev.Id)), call, 50, ev.Shouts,
-                s => new XElement("shout", new XElement("body", s.Body), new XElement("author", s.Author), new XElement("date", SocialXml.Date(s.Date))));
+            return ShoutsElement(call, ev.Shouts, new XAttribute("event", ev.Id));
         }
 
         [Method("event.shout", NeedsSession = true, Write = true)]
@@ -66,11 +44,7 @@ namespace LastFmServer
         [Method("event.share", NeedsSession = true, Write = true)]
         static object EventShare(Call call)
         {
-            call.Data.FindEvent(call.Required("event"));
-            string[] recipients = call.Required("recipient").Split(',').Select(r => r.Trim()).ToArray();
-            if (recipients.Length > 10 || recipients.Any(r => !r.Contains("@") && call.Data.FindUser(r) == null))
-                throw new LfmException(6, "Invalid parameters - Invalid recipient");
-            return null;
+            return ShareItem(call, call.Data.FindEvent(call.Required("event")));
         }
     }
 }

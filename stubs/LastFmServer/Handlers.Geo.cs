@@ -28,7 +28,7 @@ namespace LastFmServer
                 events = events.Where(e => string.Equals(e.City, strLocation, StringComparison.OrdinalIgnoreCase) || string.Equals(e.Country, strLocation, StringComparison.OrdinalIgnoreCase));
             }
             return SocialXml.Paged(new XElement("events", new XAttribute("location", strLocation)), call, 10,
-                events.OrderBy(e => e.Start).ToList(), e => EventXml(call, e));
+                events.OrderBy(e => e.Start).ToList(), e => EventElement(call, e));
         }
 
         [Method("geo.getTopArtists")]

@@ -82,11 +82,6 @@ namespace LastFmServer
             return call.BaseUrl + string.Join("/", parts.Select(Uri.EscapeDataString));
         }
 
-        public static string Date(DateTime dt)
-        {
-            return dt.ToString("ddd, d MMM yyyy HH:mm:ss", CultureInfo.InvariantCulture);
-        }
-
         public static long UnixTime(DateTime dt)
         {
             return (long)(dt - new DateTime(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc)).TotalSeconds;

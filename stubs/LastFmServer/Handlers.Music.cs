@@ -87,11 +87,11 @@ namespace LastFmServer
             return new XElement("user", new XElement("name", user.Name), new XElement("realname", user.RealName), new XElement("url", Url(call, "user", user.Name)), aoMore);
         }
 
-        public static XElement EventElement(Call call, Event ev)
+        public static XElement EventElement(Call call, MusicEvent ev)
         {
             return new XElement("event", new XAttribute(XNamespace.Xmlns + "geo", xnsGeo),
                 new XElement("id", ev.Id), new XElement("title", ev.Title),
-                new XElement("artists", ev.Artists.Select(a => new XElement("artist", a.Name)), new XElement("headliner", ev.Artists[0].Name)),
+                new XElement("artists", ev.Artists.Select(a => new XElement("artist", a)), new XElement("headliner", ev.Headliner)),
                 new XElement("venue", new XElement("name", ev.Venue),
                     new XElement("location", new XElement("city", ev.City), new XElement("country", ev.Country),
                         new XElement(xnsGeo + "point", new XElement(xnsGeo + "lat", ev.Lat), new XElement(xnsGeo + "long", ev.Long)))),
