@@ -76,6 +76,14 @@ Public Class RadioTests
         Assert.Equal("Harbour Lights", radio.GetPlaylist().NextTrack.Title)
         radio.Tune(StationUrlBuilder.GetUserTagStation("bob", "late night"))
         Assert.Equal("Quiet Engines", radio.GetPlaylist().NextTrack.Artist)
+        Assert.True(New LastFmTrackMethods With {.Session = radio.Session}.Love("Mira Sol", "Satellites"))
+        radio.Tune(StationUrlBuilder.GetUserLovedTracksStation("alice"))
+        Assert.Equal("Satellites", radio.GetPlaylist().NextTrack.Title)
+        Dim playlists As New LastFmPlaylistMethods With {.Session = radio.Session}
+        Dim created As SimplePlaylist = playlists.Create("Radio", "")
+        Assert.True(playlists.AddTrack(created.Id, "Quiet Engines", "Drift"))
+        radio.Tune(StationUrlBuilder.GetUserPlaylistStation(created.Id, False))
+        Assert.Equal("Drift", radio.GetPlaylist().NextTrack.Title)
 
         Dim empty As New Radio.RadioTune(StationUrlBuilder.GetGlobalTagStation("polka"), "")
         empty.AuthData = Settings20.AuthData

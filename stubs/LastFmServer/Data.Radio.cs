@@ -30,7 +30,7 @@ namespace LastFmServer
         }
 
         /// <summary>Tunes the session to a lastfm:// station of the kinds LastFmLib's StationUrlBuilder makes:
-        /// globaltags/TAG, artist/ARTIST/similar, user/USER/personal, usertags/USER/TAG.
+        /// globaltags/TAG, artist/ARTIST/similar, user/USER/personal, user/USER/loved, usertags/USER/TAG, playlist/ID[/shuffle].
         /// Error 25 for another station, 20 when the station has no tracks; the session keeps its station then.</summary>
         public void Tune(RadioSession rs, string strStation)
         {
@@ -58,6 +58,20 @@ namespace LastFmServer
                 strType = "user";
                 strName = parts[1] + "'s Library";
                 tracks = user == null ? Enumerable.Empty<Track>() : user.Plays.Where(p => p.Track != null).OrderByDescending(p => p.Count).Select(p => p.Track);
+            }
+            else if (strKind == "user" && parts.Length == 3 && parts[2] == "loved")
+            {
+                strType = "user";
+                strName = parts[1] + "'s Loved Tracks";
+                tracks = Loved.Where(m => string.Equals(m.User, parts[1], StringComparison.OrdinalIgnoreCase)).Select(m => m.Track);
+            }
+            else if (strKind == "playlist" && (parts.Length == 2 || (parts.Length == 3 && parts[2] == "shuffle")))
+            {
+                Playlist playlist = Playlists.FirstOrDefault(p => p.Id.ToString() == parts[1]);
+                strType = "playlist";
+                strName = playlist == null ? parts[1] : playlist.Title;
+                // In the playlist's order, or shuffled for playlist/ID/shuffle.
+                tracks = playlist == null ? Enumerable.Empty<Track>() : playlist.Tracks.OrderBy(t => parts.Length == 3 ? Guid.NewGuid() : Guid.Empty);
             }
             else if (strKind == "usertags" && parts.Length == 3)
             {
