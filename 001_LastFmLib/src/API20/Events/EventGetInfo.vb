@@ -4,18 +4,12 @@ Namespace API20.Events
     ''' event.getInfo: an event with its lineup, venue and attendance.
     ''' </summary>
     Public Class EventGetInfo
-        Inherits Base.BaseElementRequest(Of Types.MusicEvent)
+        Inherits Base.NamedRequest(Of Types.MusicEvent)
 
         Public Sub New(ByVal eventid As Integer)
-            MyBase.New(Function(x) New Types.MusicEvent(x))
+            MyBase.New("event.getInfo", Function(x) New Types.MusicEvent(x))
             AddParam("event", eventid)
         End Sub
-
-        Protected Overrides ReadOnly Property MethodName As String
-            Get
-                Return "event.getInfo"
-            End Get
-        End Property
 
     End Class
 

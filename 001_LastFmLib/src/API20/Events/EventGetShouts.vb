@@ -4,20 +4,11 @@ Namespace API20.Events
     ''' event.getShouts: a page of the event's shoutbox, newest first.
     ''' </summary>
     Public Class EventGetShouts
-        Inherits Base.BaseElementRequest(Of Types.ShoutsResult)
+        Inherits Base.PagedRequest(Of Types.ShoutsResult)
 
         Public Sub New(ByVal eventid As Integer, ByVal page As Integer, ByVal limit As Integer)
-            MyBase.New(Function(x) New Types.ShoutsResult(x))
-            AddParam("event", eventid)
-            AddParam("page", page)
-            AddParam("limit", limit)
+            MyBase.New("event.getShouts", Function(x) New Types.ShoutsResult(x), "event", CStr(eventid), page, limit)
         End Sub
-
-        Protected Overrides ReadOnly Property MethodName As String
-            Get
-                Return "event.getShouts"
-            End Get
-        End Property
 
     End Class
 

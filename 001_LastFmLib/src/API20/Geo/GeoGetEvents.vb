@@ -5,10 +5,10 @@ Namespace API20.Geo
     ''' Y longitude), within distance km; one page of them.
     ''' </summary>
     Public Class GeoGetEvents
-        Inherits Base.BaseListRequest(Of Types.MusicEvent)
+        Inherits Base.ListRequest(Of Types.MusicEvent)
 
         Public Sub New(ByVal location As String, ByVal distance As Integer, ByVal page As Integer)
-            MyBase.New(Function(x) New Types.MusicEvent(x))
+            MyBase.New("geo.getEvents", "event", Function(x) New Types.MusicEvent(x))
             AddParam("location", location)
             AddParam("distance", distance)
             AddParam("page", page)
@@ -19,12 +19,6 @@ Namespace API20.Geo
             AddParam("lat", geoPoint.X.ToString(Globalization.CultureInfo.InvariantCulture))
             AddParam("long", geoPoint.Y.ToString(Globalization.CultureInfo.InvariantCulture))
         End Sub
-
-        Protected Overrides ReadOnly Property MethodName As String
-            Get
-                Return "geo.getEvents"
-            End Get
-        End Property
 
     End Class
 

@@ -4,20 +4,11 @@ Namespace API20.Groups
     ''' group.getMembers: a page of the group's members.
     ''' </summary>
     Public Class GroupGetMembers
-        Inherits Base.BaseElementRequest(Of Types.GroupMemberList)
+        Inherits Base.PagedRequest(Of Types.GroupMemberList)
 
         Public Sub New(ByVal group As String, ByVal page As Integer, ByVal limit As Integer)
-            MyBase.New(Function(x) New Types.GroupMemberList(x))
-            AddParam("group", group)
-            AddParam("page", page)
-            AddParam("limit", limit)
+            MyBase.New("group.getMembers", Function(x) New Types.GroupMemberList(x), "group", group, page, limit)
         End Sub
-
-        Protected Overrides ReadOnly Property MethodName As String
-            Get
-                Return "group.getMembers"
-            End Get
-        End Property
 
     End Class
 

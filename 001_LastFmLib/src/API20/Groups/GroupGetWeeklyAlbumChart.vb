@@ -7,14 +7,8 @@ Namespace API20.Groups
         Inherits GroupChartRequest(Of Types.AlbumInfo)
 
         Public Sub New(ByVal group As String, ByVal chartInfo As Types.ChartInfo)
-            MyBase.New(group, chartInfo, Function(x) New Types.AlbumInfo(x))
+            MyBase.New("group.getWeeklyAlbumChart", "album", group, chartInfo, Function(x) New Types.AlbumInfo(x))
         End Sub
-
-        Protected Overrides ReadOnly Property MethodName As String
-            Get
-                Return "group.getWeeklyAlbumChart"
-            End Get
-        End Property
 
     End Class
 

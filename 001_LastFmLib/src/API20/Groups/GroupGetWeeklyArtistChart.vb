@@ -7,14 +7,8 @@ Namespace API20.Groups
         Inherits GroupChartRequest(Of Types.ArtistInfo)
 
         Public Sub New(ByVal group As String, ByVal chartInfo As Types.ChartInfo)
-            MyBase.New(group, chartInfo, Function(x) New Types.ArtistInfo(x))
+            MyBase.New("group.getWeeklyArtistChart", "artist", group, chartInfo, Function(x) New Types.ArtistInfo(x))
         End Sub
-
-        Protected Overrides ReadOnly Property MethodName As String
-            Get
-                Return "group.getWeeklyArtistChart"
-            End Get
-        End Property
 
     End Class
 

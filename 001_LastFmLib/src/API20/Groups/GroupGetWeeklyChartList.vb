@@ -4,18 +4,12 @@ Namespace API20.Groups
     ''' group.getWeeklyChartList: the date ranges of the group's weekly charts.
     ''' </summary>
     Public Class GroupGetWeeklyChartList
-        Inherits Base.BaseElementRequest(Of Types.GroupWeeklyChartList)
+        Inherits Base.NamedRequest(Of Types.GroupWeeklyChartList)
 
         Public Sub New(ByVal group As String)
-            MyBase.New(Function(x) New Types.GroupWeeklyChartList(x))
+            MyBase.New("group.getWeeklyChartList", Function(x) New Types.GroupWeeklyChartList(x))
             AddParam("group", group)
         End Sub
-
-        Protected Overrides ReadOnly Property MethodName As String
-            Get
-                Return "group.getWeeklyChartList"
-            End Get
-        End Property
 
     End Class
 

@@ -7,14 +7,8 @@ Namespace API20.Groups
         Inherits GroupChartRequest(Of Types.Track)
 
         Public Sub New(ByVal group As String, ByVal chartInfo As Types.ChartInfo)
-            MyBase.New(group, chartInfo, Function(x) New Types.Track(x))
+            MyBase.New("group.getWeeklyTrackChart", "track", group, chartInfo, Function(x) New Types.Track(x))
         End Sub
-
-        Protected Overrides ReadOnly Property MethodName As String
-            Get
-                Return "group.getWeeklyTrackChart"
-            End Get
-        End Property
 
     End Class
 

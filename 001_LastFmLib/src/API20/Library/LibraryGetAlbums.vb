@@ -7,14 +7,8 @@ Namespace API20.Library
         Inherits LibraryListRequest(Of Types.AlbumInfo)
 
         Public Sub New(ByVal user As String, ByVal page As Integer, ByVal limit As Integer)
-            MyBase.New(user, page, limit, Function(x) New Types.AlbumInfo(x))
+            MyBase.New("library.getAlbums", "album", user, page, limit, Function(x) New Types.AlbumInfo(x))
         End Sub
-
-        Protected Overrides ReadOnly Property MethodName As String
-            Get
-                Return "library.getAlbums"
-            End Get
-        End Property
 
     End Class
 

@@ -7,14 +7,8 @@ Namespace API20.Library
         Inherits LibraryListRequest(Of Types.Track)
 
         Public Sub New(ByVal user As String, ByVal page As Integer, ByVal limit As Integer)
-            MyBase.New(user, page, limit, Function(x) New Types.Track(x))
+            MyBase.New("library.getTracks", "track", user, page, limit, Function(x) New Types.Track(x))
         End Sub
-
-        Protected Overrides ReadOnly Property MethodName As String
-            Get
-                Return "library.getTracks"
-            End Get
-        End Property
 
     End Class
 
