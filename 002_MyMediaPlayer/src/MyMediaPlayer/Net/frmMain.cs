@@ -506,7 +506,8 @@ namespace MyMediaPlayer.Net
         /// <summary>
         /// Routes a file by type. Audio goes into the Now Playing list and, if it is on show, into
         /// the current audio view. Images always go to the details view, and also to the filmstrip
-        /// or thumbnail view if that one is on show. Other files are ignored.
+        /// or thumbnail view if that one is on show. Videos go to the video details view. Other
+        /// files are ignored.
         /// </summary>
         private void AddFileToNowPlaying(string strFilename)
         {
@@ -556,6 +557,8 @@ namespace MyMediaPlayer.Net
                     AddFileToThumbnailView(strFilename);
                 }
             }
+            else if (FormatUtils.IsSupportedVideo(strFilename))
+                ctlVideoDetailsView1.Add(strFilename);
         }        
 
         /// <summary>
