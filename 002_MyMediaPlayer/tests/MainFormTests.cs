@@ -32,6 +32,7 @@ namespace MyMediaPlayer.Net.Tests
         public MainFormTests()
         {
             Directory.CreateDirectory(strFolder);
+            MyMediaPlayer.Net.Databases.TrackDataClassesDataContext.DatabaseFile = Path.Combine(strFolder, "library.db3");
             frm = new frmMain();
         }
 

@@ -71,6 +71,7 @@ namespace MyMediaPlayer.Net
             }
 
             UpdateLibraryListSize();
+            LastFMAutoLogin();
         }
 
         private void frmMain_FormClosing(object sender, FormClosingEventArgs e)

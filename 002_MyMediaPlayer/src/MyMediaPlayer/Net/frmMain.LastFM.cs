@@ -21,14 +21,14 @@ namespace MyMediaPlayer.Net
         /// </summary>
         private void LastFMAutoLogin()
         {
-            if (this.opts.LastFMAutoLogin == true)
+            if (this.options.LastFMAutoLogin == true)
                 this.LastFMSignIn();
         }
 
         private void LastFMSignIn()
         {
             LastFM.LoadSettings();
-            this.lastFM = LastFM.SignIn(this.opts, this);
+            this.lastFM = LastFM.SignIn(this.options, this);
         }
         #endregion
     }
