@@ -103,7 +103,7 @@ namespace MyMediaPlayer.Net.Tests
                     return Cat(Atom("ftyp", Text("M4A "), BE(0), Text("M4A mp42")), Atom("mdat", new byte[16]), Atom("moov", Atom("mvhd", new byte[100]), Atom("udta", meta)));
                 case ".flac":
                     byte[] comments = Cat(Vorbis("test"), LE(4), Vorbis("TITLE=T1"), Vorbis("ARTIST=A1"), Vorbis("ALBUM=Al1"), Vorbis("TRACKNUMBER=3/9"));
-                    return Cat(Text("fLaC"), new byte[] { 0 }, BE(34, 3), new byte[34], new byte[] { 4 }, BE(comments.Length, 3), comments, new byte[] { 0x81 }, BE(4, 3), new byte[4]);
+                    return Cat(Text("fLaC"), new byte[] { 0 }, BE(34, 3), new byte[34], new byte[] { 0x84 }, BE(comments.Length, 3), comments); // the comments are the last block
                 case ".wav":
                     byte[] info = Cat(Text("INFO"), Riff("INAM", "T1\0"), Riff("IART", "A1\0"));
                     byte[] chunks = Cat(Text("WAVE"), Text("fmt "), LE(16), new byte[] { 1, 0, 1, 0, 0x40, 0x1F, 0, 0, 0x80, 0x3E, 0, 0, 2, 0, 16, 0 },
