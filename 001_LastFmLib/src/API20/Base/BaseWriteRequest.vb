@@ -2,10 +2,34 @@ Namespace API20.Base
 
     ''' <summary>
     ''' A call that changes data for the session's user: signed, with the session key, sent as POST.
-    ''' Result is True when the service answered ok.
+    ''' Result is what read takes from the answer's element.
+    ''' </summary>
+    Public MustInherit Class BaseWriteRequest(Of T)
+        Inherits NamedRequest(Of T)
+
+        Protected Sub New(ByVal method As String, ByVal read As Func(Of XElement, T))
+            MyBase.New(method, read)
+        End Sub
+
+        Protected Overrides ReadOnly Property RequiresSession As Boolean
+            Get
+                Return True
+            End Get
+        End Property
+
+        Protected Overrides ReadOnly Property IsWriteRequest As Boolean
+            Get
+                Return True
+            End Get
+        End Property
+
+    End Class
+
+    ''' <summary>
+    ''' A write call whose Result is True when the service answered ok.
     ''' </summary>
     Public MustInherit Class BaseWriteRequest
-        Inherits NamedRequest(Of Boolean)
+        Inherits BaseWriteRequest(Of Boolean)
 
         ''' <summary>
         ''' For a subclass that overrides MethodName.
@@ -20,18 +44,6 @@ Namespace API20.Base
         Protected Sub New(ByVal method As String)
             MyBase.New(method, Function(x) True)
         End Sub
-
-        Protected Overrides ReadOnly Property RequiresSession As Boolean
-            Get
-                Return True
-            End Get
-        End Property
-
-        Protected Overrides ReadOnly Property IsWriteRequest As Boolean
-            Get
-                Return True
-            End Get
-        End Property
 
         ''' <summary>
         ''' Adds a list parameter (tags, recipients) as comma separated text; Nothing is left out.

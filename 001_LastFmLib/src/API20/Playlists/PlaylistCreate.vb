@@ -4,25 +4,13 @@ Namespace API20.Playlists
     ''' playlist.create: a new, empty playlist of the session's user.
     ''' </summary>
     Public Class PlaylistCreate
-        Inherits Base.NamedRequest(Of Types.SimplePlaylist)
+        Inherits Base.BaseWriteRequest(Of Types.SimplePlaylist)
 
         Public Sub New(ByVal title As String, ByVal description As String)
             MyBase.New("playlist.create", Function(x) New Types.SimplePlaylist(x.<playlist>.First))
             AddParam("title", title)
             AddParam("description", description)
         End Sub
-
-        Protected Overrides ReadOnly Property RequiresSession As Boolean
-            Get
-                Return True
-            End Get
-        End Property
-
-        Protected Overrides ReadOnly Property IsWriteRequest As Boolean
-            Get
-                Return True
-            End Get
-        End Property
 
     End Class
 

@@ -5,39 +5,18 @@ Namespace API20.Tracks
     ''' profile. Result is True when the service accepted the scrobble.
     ''' </summary>
     Public Class TrackScrobble
-        Inherits Base.BaseRequest(Of Boolean)
+        Inherits Base.BaseWriteRequest(Of Boolean)
 
         ''' <param name="timestamp">When the track started playing.</param>
         ''' <param name="duration">Seconds; 0 leaves it out, as does 0 for trackNumber.</param>
         Public Sub New(ByVal artist As String, ByVal track As String, ByVal timestamp As Date, ByVal album As String, ByVal duration As Integer, ByVal trackNumber As Integer)
+            MyBase.New("track.scrobble", Function(x) CInt(x.@accepted) > 0)
             AddParam("artist", artist)
             AddParam("track", track)
             AddParam("timestamp", CStr(CLng((timestamp.ToUniversalTime - New Date(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc)).TotalSeconds)))
             AddParam("album", album)
             AddParam("duration", duration)
             AddParam("trackNumber", trackNumber)
-        End Sub
-
-        Protected Overrides ReadOnly Property MethodName As String
-            Get
-                Return "track.scrobble"
-            End Get
-        End Property
-
-        Protected Overrides ReadOnly Property RequiresSession As Boolean
-            Get
-                Return True
-            End Get
-        End Property
-
-        Protected Overrides ReadOnly Property IsWriteRequest As Boolean
-            Get
-                Return True
-            End Get
-        End Property
-
-        Protected Overrides Sub ParseResult(ByVal lfm As XElement)
-            m_result = CInt(lfm.<scrobbles>.@accepted) > 0
         End Sub
 
     End Class
