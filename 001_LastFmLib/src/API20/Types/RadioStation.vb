@@ -1,18 +1,16 @@
 Namespace API20.Types
 
     ''' <summary>
-    ''' A tuned radio station (radio.tune).
+    ''' A tuned radio station (radio.tune): its kind, name and web page.
     ''' </summary>
     Public Class RadioStation
+        Inherits API10.TypeClasses.Station
 
         Private m_type As String
-        Private m_name As String
-        Private m_url As String
 
         Public Sub New(ByVal type As String, ByVal name As String, ByVal url As String)
+            MyBase.New(name, url)
             m_type = type
-            m_name = name
-            m_url = url
         End Sub
 
         ''' <summary>
@@ -21,21 +19,6 @@ Namespace API20.Types
         Public ReadOnly Property Type() As String
             Get
                 Return m_type
-            End Get
-        End Property
-
-        Public ReadOnly Property Name() As String
-            Get
-                Return m_name
-            End Get
-        End Property
-
-        ''' <summary>
-        ''' The station's web page.
-        ''' </summary>
-        Public ReadOnly Property Url() As String
-            Get
-                Return m_url
             End Get
         End Property
 
