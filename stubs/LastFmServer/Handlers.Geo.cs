@@ -27,8 +27,7 @@ namespace LastFmServer
                 strLocation = call.Required("location");
                 events = events.Where(e => string.Equals(e.City, strLocation, StringComparison.OrdinalIgnoreCase) || string.Equals(e.Country, strLocation, StringComparison.OrdinalIgnoreCase));
             }
-            return SocialXml.Paged(new XElement("events", new XAttribute("location", strLocation)), call, 10,
-                events.OrderBy(e => e.Start).ToList(), e => EventElement(call, e));
+            return PagedElement(call, "events", events.OrderBy(e => e.Start).ToList(), 10, e => EventElement(call, e), new XAttribute("location", strLocation));
         }
 
         [Method("geo.getTopArtists")]

@@ -14,7 +14,7 @@ namespace LastFmServer
         static object GroupGetMembers(Call call)
         {
             Group group = call.Data.FindGroup(call.Required("group"));
-            return SocialXml.Paged(new XElement("members", new XAttribute("for", group.Name)), call, 50, group.Members, m => SocialXml.UserXml(call, m.User));
+            return PagedElement(call, "members", group.Members, 50, m => UserElement(call, m.User), new XAttribute("for", group.Name));
         }
 
         [Method("group.getWeeklyChartList")]

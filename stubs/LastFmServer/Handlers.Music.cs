@@ -52,12 +52,12 @@ namespace LastFmServer
         #endregion
 
         #region Elements
-        static string Url(Call call, params string[] astrParts)
+        internal static string Url(Call call, params string[] astrParts)
         {
             return call.BaseUrl + string.Join("/", astrParts.Select(s => Uri.EscapeDataString(s).Replace("%20", "+")));
         }
 
-        static XElement ArtistRef(Call call, Artist artist)
+        internal static XElement ArtistRef(Call call, Artist artist)
         {
             return new XElement("artist", new XElement("name", artist.Name), new XElement("mbid", artist.Mbid), new XElement("url", Url(call, "music", artist.Name)));
         }
@@ -67,12 +67,12 @@ namespace LastFmServer
             return new XElement("artist", new XElement("name", artist.Name), new XElement("mbid", artist.Mbid), new XElement("url", Url(call, "music", artist.Name)), new XElement("streamable", 0), aoMore);
         }
 
-        static XElement AlbumElement(Call call, Album album, params object[] aoMore)
+        internal static XElement AlbumElement(Call call, Album album, params object[] aoMore)
         {
             return new XElement("album", new XElement("name", album.Name), ArtistRef(call, album.Artist), new XElement("mbid", album.Mbid), new XElement("url", Url(call, "music", album.Artist.Name, album.Name)), aoMore);
         }
 
-        static XElement TrackElement(Call call, Track track, params object[] aoMore)
+        internal static XElement TrackElement(Call call, Track track, params object[] aoMore)
         {
             return new XElement("track", new XElement("name", track.Name), new XElement("duration", track.Duration), new XElement("mbid", track.Mbid), new XElement("url", Url(call, "music", track.Artist.Name, "_", track.Name)), new XElement("streamable", 0), ArtistRef(call, track.Artist), aoMore);
         }
@@ -101,7 +101,7 @@ namespace LastFmServer
         }
 
         /// <summary>Items numbered with rank attributes, 1 first.</summary>
-        static IEnumerable<XElement> Ranked(IEnumerable<XElement> items)
+        internal static IEnumerable<XElement> Ranked(IEnumerable<XElement> items)
         {
             return items.Select((x, i) => { x.Add(new XAttribute("rank", i + 1)); return x; });
         }

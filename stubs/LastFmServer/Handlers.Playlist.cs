@@ -24,8 +24,8 @@ namespace LastFmServer
                     new XElement("date", playlist.Created.ToString("yyyy-MM-ddTHH:mm:ss")),
                     new XElement("size", playlist.Tracks.Count),
                     new XElement("streamable", 0),
-                    new XElement("creator", SocialXml.Url(call, "user", playlist.User)),
-                    new XElement("url", SocialXml.Url(call, "user", playlist.User, "playlists", playlist.Id.ToString()))));
+                    new XElement("creator", Url(call, "user", playlist.User)),
+                    new XElement("url", Url(call, "user", playlist.User, "playlists", playlist.Id.ToString()))));
         }
 
         [Method("playlist.addTrack", NeedsSession = true, Write = true)]
@@ -45,14 +45,14 @@ namespace LastFmServer
             return new XElement(xspf + "playlist", new XAttribute("version", 1),
                 new XElement(xspf + "title", playlist.Title),
                 new XElement(xspf + "annotation", playlist.Description),
-                new XElement(xspf + "creator", SocialXml.Url(call, "user", playlist.User)),
+                new XElement(xspf + "creator", Url(call, "user", playlist.User)),
                 new XElement(xspf + "date", playlist.Created.ToString("yyyy-MM-ddTHH:mm:ss")),
                 new XElement(xspf + "trackList", playlist.Tracks.Select(t => new XElement(xspf + "track",
                     new XElement(xspf + "title", t.Name),
                     new XElement(xspf + "album", t.Album == null ? "" : t.Album.Name),
                     new XElement(xspf + "creator", t.Artist.Name),
                     new XElement(xspf + "duration", t.Duration * 1000),
-                    new XElement(xspf + "info", SocialXml.Url(call, "music", t.Artist.Name, "_", t.Name))))));
+                    new XElement(xspf + "info", Url(call, "music", t.Artist.Name, "_", t.Name))))));
         }
 
         static Playlist FindPlaylist(Call call, string strId)

@@ -19,10 +19,10 @@ namespace LastFmServer
             double dNorm = Math.Sqrt(side1.Values.Sum(w => (double)w * w)) * Math.Sqrt(side2.Values.Sum(w => (double)w * w));
             double dScore = dNorm == 0 ? 0 : shared.Sum(a => (double)side1[a] * side2[a]) / dNorm;
             return new XElement("comparison",
-                new XElement("input", new[] { "1", "2" }.Where(n => call["type" + n] == "user").Select(n => SocialXml.UserXml(call, call.Data.FindUser(call["value" + n])))),
+                new XElement("input", new[] { "1", "2" }.Where(n => call["type" + n] == "user").Select(n => UserElement(call, call.Data.FindUser(call["value" + n])))),
                 new XElement("result",
                     new XElement("score", dScore.ToString("0.########", CultureInfo.InvariantCulture)),
-                    new XElement("artists", new XAttribute("matches", shared.Count), shared.Take(call.Int("limit", 5)).Select(a => SocialXml.ArtistXml(call, a)))));
+                    new XElement("artists", new XAttribute("matches", shared.Count), shared.Take(call.Int("limit", 5)).Select(a => ArtistRef(call, a)))));
         }
 
         /// <summary>The artists of side 1 or 2 (typeN, valueN) with their weights.</summary>
