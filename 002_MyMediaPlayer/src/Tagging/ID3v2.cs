@@ -375,7 +375,7 @@ namespace Tagging
                     fs.Seek(iExtendedHeaderLength, SeekOrigin.Current);
                 }
 
-                while (fs.Position < (tagSize - 10))
+                while (fs.Position <= tagSize) // a 10-byte frame header still fits before the tag ends at 10 + tagSize
                 {
                     try
                     {
