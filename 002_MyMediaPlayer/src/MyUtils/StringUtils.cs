@@ -1044,16 +1044,19 @@ namespace MyUtils
         }
 
         /// <summary>
-        /// The reverse of GetSmallTimeFormat for "h:mm:ss" (more than 5 characters) and "mm:ss".
-        /// The bare-seconds form it writes is not read back, and Convert throws on input that is
-        /// not numeric.
+        /// The reverse of GetSmallTimeFormat for "h:mm:ss" (more than 5 characters), "mm:ss" and
+        /// the bare seconds it writes below a minute. Convert throws on input that is not numeric.
         /// </summary>
         public static long GetFromSmallTimeFormat(this string strTime)
         {
             long lNumSecs = 0;
 
             int info1, info2, info3;
-            if (strTime.Length > 5)
+            if (strTime.IndexOf(":") < 0)
+            {
+                lNumSecs = Convert.ToInt64(strTime);
+            }
+            else if (strTime.Length > 5)
             {
                 info1 = Convert.ToInt32(strTime.Substring(0, strTime.IndexOf(":")));
                 info2 = Convert.ToInt32(strTime.Substring(strTime.IndexOf(":") + 1, 2));
