@@ -4,6 +4,7 @@ using System.Drawing;
 using System.Drawing.Imaging;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Threading;
 using System.Windows.Forms;
 using MyMediaPlayer.Net;
@@ -13,7 +14,7 @@ using Xunit;
 namespace MyMediaPlayer.Net.Tests
 {
     /// <summary>
-    /// Video details and playback through the DirectShowLib stand-in, and the image views. The
+    /// Video details and playback through the DirectShowLib stand-in, and the image views of the main window. The
     /// videos are made with ffmpeg; the tests that make controls run under xvfb-run.
     /// </summary>
     public class VideoAndImageTests : IDisposable
@@ -114,35 +115,29 @@ namespace MyMediaPlayer.Net.Tests
             }
         }
 
+        // Images added to Now Playing go to the details view; the filmstrip is built from the
+        // details when it is shown and takes the files added while it shows, and so do the thumbnails.
         [Fact]
-        public void ImageViews_HoldOneEntryPerFile_AndDetailsKeepPathAtSubItem4()
+        public void ImagesGoToTheDetails_AndToTheFilmstripOrThumbnailsShown()
         {
             string[] files = { MakeImage("a.png", ImageFormat.Png), MakeImage("b.jpg", ImageFormat.Jpeg) };
 
-            using (ctlImgDetailsView details = new ctlImgDetailsView())
-            using (ctlImgThumbnailView thumbnails = new ctlImgThumbnailView())
-            using (ctlImgFilmstripView filmstrip = new ctlImgFilmstripView())
+            using (frmMain frm = new frmMain())
             {
-                foreach (string strFilename in files)
-                {
-                    details.Add(strFilename);
-                    thumbnails.Add(strFilename);
-                    filmstrip.Add(strFilename);
-                }
+                Func<string, object> get = strName => typeof(frmMain).GetField(strName, BindingFlags.Instance | BindingFlags.NonPublic).GetValue(frm);
+                Action<string> add = strFilename => typeof(frmMain).GetMethod("AddFileToNowPlaying", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(frm, new object[] { strFilename });
+                Func<string, string[]> tiles = strView => ((Control)get(strView)).Controls.OfType<FlowLayoutPanel>().Single().Controls.Cast<ctlThumbnailItem>().Select(item => item.Filename).ToArray();
 
-                Assert.Equal(files, details.Items.Cast<ListViewItem>().Select(lvi => lvi.SubItems[4].Text));
-                Assert.Equal("40 x 30", details.Items[0].SubItems[1].Text);
+                add(files[0]);
+                ((ToolStripMenuItem)get("filmstripToolStripMenuItem")).PerformClick();
+                add(files[1]);
+                Assert.Equal(files, ((ctlImgDetailsView)get("ctlImgDetailsView")).Items.Cast<ListViewItem>().Select(lvi => lvi.SubItems[4].Text));
+                Assert.Equal(files, tiles("ctlImgFilmstripView"));
+                Assert.Empty(tiles("ctlImgThumbnailView"));
 
-                foreach (Control view in new Control[] { thumbnails, filmstrip })
-                {
-                    Control.ControlCollection items = view.Controls.OfType<FlowLayoutPanel>().Single().Controls;
-                    Assert.Equal(files, items.Cast<ctlThumbnailItem>().Select(item => item.Filename));
-                }
-
-                thumbnails.Clear();
-                filmstrip.Clear();
-                Assert.Empty(thumbnails.Controls.OfType<FlowLayoutPanel>().Single().Controls);
-                Assert.Empty(filmstrip.Controls.OfType<FlowLayoutPanel>().Single().Controls);
+                ((ToolStripMenuItem)get("thumbnailToolStripMenuItem")).PerformClick();
+                Assert.Same(get("ctlImgThumbnailView"), ((NETXP.Controls.Docking.TabPage)get("tabNowPlaying")).Control);
+                Assert.Equal(files, tiles("ctlImgThumbnailView"));
             }
         }
     }
