@@ -65,11 +65,7 @@ Namespace API10.WebRequests
         ''' </summary>
         Friend Shared Function Download(ByVal page As String, ByVal params As Dictionary(Of String, String)) As String
             Dim url As String = General.Settings.BaseHost.ToString & "radio/" & page & "?" & String.Join("&", params.Select(Function(p) p.Key & "=" & Uri.EscapeDataString(p.Value)))
-            Dim req As Net.HttpWebRequest = CType(Net.WebRequest.Create(url), Net.HttpWebRequest)
-            req.Timeout = General.Settings.DefaultRequestTimeout
-            req.ReadWriteTimeout = General.Settings.DefaultRequestTimeout
-            req.UserAgent = General.Settings.UserAgent
-            Using resp As Net.WebResponse = req.GetResponse
+            Using resp As Net.WebResponse = API20.Base.BaseRequest.CreateWebRequest(url).GetResponse
                 Using sr As New StreamReader(resp.GetResponseStream, Encoding.UTF8)
                     Return sr.ReadToEnd
                 End Using

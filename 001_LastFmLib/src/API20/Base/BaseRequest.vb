@@ -164,16 +164,24 @@ Namespace API20.Base
         End Function
 
         ''' <summary>
+        ''' A web request to url that honours Settings.DefaultRequestTimeout and UserAgent.
+        ''' </summary>
+        Friend Shared Function CreateWebRequest(ByVal url As String) As HttpWebRequest
+            Dim req As HttpWebRequest = CType(WebRequest.Create(url), HttpWebRequest)
+            req.Timeout = General.Settings.DefaultRequestTimeout
+            req.ReadWriteTimeout = General.Settings.DefaultRequestTimeout
+            req.UserAgent = General.Settings.UserAgent
+            Return req
+        End Function
+
+        ''' <summary>
         ''' Sends the encoded parameters to BaseHost/2.0/ and returns the lfm element of the answer,
         ''' also of an answer with an HTTP error status.
         ''' </summary>
         Private Function GetAnswer(ByVal query As String) As XElement
             Dim url As String = General.Settings.BaseHost.ToString & "2.0/"
             If Not IsWriteRequest Then url &= "?" & query
-            Dim req As HttpWebRequest = CType(WebRequest.Create(url), HttpWebRequest)
-            req.Timeout = General.Settings.DefaultRequestTimeout
-            req.ReadWriteTimeout = General.Settings.DefaultRequestTimeout
-            req.UserAgent = General.Settings.UserAgent
+            Dim req As HttpWebRequest = CreateWebRequest(url)
             If IsWriteRequest Then
                 Dim body As Byte() = Encoding.ASCII.GetBytes(query)
                 req.Method = "POST"
