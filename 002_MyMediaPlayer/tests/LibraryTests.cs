@@ -93,27 +93,29 @@ namespace MyMediaPlayer.Net.Tests
             // reached only through the playlist, by a path relative to it
             WriteMp3(Path.Combine(strFolder, "outside", "c.mp3"), "C", "Cy");
             File.WriteAllText(Path.Combine(strImport, "list.m3u"), "../outside/c.mp3\n");
+            WriteMp3(Path.Combine(strFolder, "outside", "d.mp3"), "D", "Di");
+            File.WriteAllText(Path.Combine(strImport, "list.smi"), "<smil><body><seq><audio src=\"../outside/d.mp3\"/></seq></body></smil>\n");
 
             using (frmMain frm = new frmMain())
             {
                 Import(frm, strImport);
                 Import(frm, strImport);
 
-                Assert.Equal(new[] { "A", "B", "C" }, new TrackDataClassesDataContext().Tracks.Select(t => t.Title).ToList().OrderBy(s => s));
-                Assert.Equal(3, ((ListView)Field(frm, "lstLibrary")).VirtualListSize);
+                Assert.Equal(new[] { "A", "B", "C", "D" }, new TrackDataClassesDataContext().Tracks.Select(t => t.Title).ToList().OrderBy(s => s));
+                Assert.Equal(4, ((ListView)Field(frm, "lstLibrary")).VirtualListSize);
             }
         }
 
         [Fact]
-        public void EnqueueTakesExactlyTheSelectedRowsOfTheSearch()
+        public void EnqueueTakesExactlyTheCtrlSelectedRowsOfTheSearch()
         {
             string strImport = Path.Combine(strFolder, "import");
             Directory.CreateDirectory(strImport);
             // all tracks: Al B, Ann A, Anna C, Annie D; searching "ann": Ann A, Anna C, Annie D
             string strA = WriteMp3(Path.Combine(strImport, "a.mp3"), "A", "Ann");
             WriteMp3(Path.Combine(strImport, "b.mp3"), "B", "Al");
-            string strC = WriteMp3(Path.Combine(strImport, "c.mp3"), "C", "Anna");
-            WriteMp3(Path.Combine(strImport, "d.mp3"), "D", "Annie");
+            WriteMp3(Path.Combine(strImport, "c.mp3"), "C", "Anna");
+            string strD = WriteMp3(Path.Combine(strImport, "d.mp3"), "D", "Annie");
 
             using (frmMain frm = new frmMain())
             {
@@ -126,12 +128,34 @@ namespace MyMediaPlayer.Net.Tests
                 // the list on screen raises its selection events
                 Assert.NotEqual(IntPtr.Zero, lstLibrary.Handle);
                 lstLibrary.SelectedIndices.Add(0);
-                lstLibrary.SelectedIndices.Add(1);
+                lstLibrary.SelectedIndices.Add(2);
 
                 Call(frm, "enqueueToolStripMenuItem_Click", null, EventArgs.Empty);
 
                 ListView lstNowPlaying = (ListView)Field(frm, "lstNowPlaying");
-                Assert.Equal(new[] { strA, strC }, lstNowPlaying.Items.Cast<ListViewItem>().Select(i => i.SubItems[4].Text));
+                Assert.Equal(new[] { strA, strD }, lstNowPlaying.Items.Cast<ListViewItem>().Select(i => i.SubItems[4].Text));
+            }
+        }
+
+        [Fact]
+        public void PlayShowsTheLengthOfTheTrackItPlays()
+        {
+            string strImport = Path.Combine(strFolder, "import");
+            Directory.CreateDirectory(strImport);
+            WriteMp3(Path.Combine(strImport, "a.mp3"), "A", "Ann");
+
+            using (frmMain frm = new frmMain())
+            {
+                Import(frm, strImport);
+                ListView lstLibrary = (ListView)Field(frm, "lstLibrary");
+                Assert.NotEqual(IntPtr.Zero, lstLibrary.Handle);
+                lstLibrary.SelectedIndices.Add(0);
+
+                Call(frm, "playToolStripMenuItem1_Click", null, EventArgs.Empty);
+
+                ListView lstNowPlaying = (ListView)Field(frm, "lstNowPlaying");
+                Assert.Equal("1", lstNowPlaying.Items[0].SubItems[2].Text);
+                Assert.True((bool)Field(frm, "bIsPlaying"));
             }
         }
 

@@ -174,6 +174,7 @@ namespace MyUtils
 				case ".txt":
 					blnIs = true;
 					break;
+				case ".smi":
 				case ".smil":
 					blnIs = true;
 					break;

@@ -744,7 +744,7 @@ namespace MyMediaPlayer.Net
 					endIndex + 1,
 					this.txtLibrarySearch.Text
 				);
-				foreach (GetTracksFilteredResult trackable in trackables)
+				foreach (GetTracksFilteredResult trackable in SelectedLibraryRows(trackables))
 					AddFileToNowPlaying(trackable.Filename);
 
 				this.tabsViews.SelectedTab = this.tabNowPlaying;
@@ -754,8 +754,8 @@ namespace MyMediaPlayer.Net
 				// lookup below throws.
 				iCurrentNowPlayingIndexPlaying = nowPlayingCount;
 
-				SelectTrack(iCurrentNowPlayingIndexPlaying);
 				PlayFile((string)lstNowPlaying.Items[iCurrentNowPlayingIndexPlaying].SubItems[4].Text);
+				SelectTrack(iCurrentNowPlayingIndexPlaying);
 			}
 		}
 		private void enqueueToolStripMenuItem_Click(object sender, EventArgs e)
@@ -778,7 +778,7 @@ namespace MyMediaPlayer.Net
 					endIndex + 1,
 					this.txtLibrarySearch.Text
 				);
-				foreach (GetTracksFilteredResult trackable in trackables)
+				foreach (GetTracksFilteredResult trackable in SelectedLibraryRows(trackables))
 				    AddFileToNowPlaying(trackable.Filename);
 
 				this.tabsViews.SelectedTab = this.tabNowPlaying;
@@ -810,7 +810,7 @@ namespace MyMediaPlayer.Net
 						endIndex + 1,
 						this.txtLibrarySearch.Text
 					);
-					foreach (GetTracksFilteredResult trackable in trackables)
+					foreach (GetTracksFilteredResult trackable in SelectedLibraryRows(trackables))
 					    filenames.Add(trackable.Filename);
 
 					frmCopyFiles frmCopyFilesTemp = new frmCopyFiles(filenames, this.dlgCopyToFolder.SelectedPath);
@@ -841,7 +841,7 @@ namespace MyMediaPlayer.Net
 						endIndex + 1,
 						this.txtLibrarySearch.Text
 					);
-					foreach (GetTracksFilteredResult trackable in trackables)
+					foreach (GetTracksFilteredResult trackable in SelectedLibraryRows(trackables))
 					    filenames.Add(trackable.Filename);
 
 					frmMoveFiles frmMoveFilesTemp = new frmMoveFiles(filenames, this.dlgCopyToFolder.SelectedPath);

@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.ComponentModel;
 using System.IO;
 using System.Linq;
@@ -39,6 +40,18 @@ namespace MyMediaPlayer.Net
                 this.iLibrarySelectionStartIndex = -1;
                 this.iLibrarySelectionEndIndex = -1;
             }
+        }
+
+        /// <summary>
+        /// Of the rows fetched for the selected range, those the list holds selected: a
+        /// Ctrl-selection is not a range. With no row selected, the rows are kept as fetched.
+        /// </summary>
+        private IEnumerable<GetTracksFilteredResult> SelectedLibraryRows(IEnumerable<GetTracksFilteredResult> rows)
+        {
+            if (this.lstLibrary.SelectedIndices.Count == 0)
+                return rows;
+            HashSet<int> setSelected = new HashSet<int>(this.lstLibrary.SelectedIndices.Cast<int>());
+            return rows.Where(row => setSelected.Contains((int)row.RowNumber - 1));
         }
 
         #endregion
