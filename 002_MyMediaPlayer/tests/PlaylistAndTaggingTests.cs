@@ -94,7 +94,8 @@ namespace MyMediaPlayer.Net.Tests
             switch (strExt)
             {
                 case ".mp3":
-                    byte[] frames = Cat(ID3Frame("TIT2", "T1"), ID3Frame("TPE1", "A1"), ID3Frame("TALB", "Al1"), ID3Frame("TRCK", "3/9"));
+                    // the album's text ends with its terminator, as ffmpeg writes them
+                    byte[] frames = Cat(ID3Frame("TIT2", "T1"), ID3Frame("TPE1", "A1"), ID3Frame("TALB", "Al1\0"), ID3Frame("TRCK", "3/9"));
                     return Cat(Text("ID3"), new byte[] { 3, 0, 0 }, BE(frames.Length), frames, new byte[] { 0xFF, 0xFB, 0x90, 0x00 }, new byte[64]); // no padding: the last frame ends the tag
                 case ".m4a":
                     byte[] ilst = Atom("ilst", MP4Item("©nam", Text("T1")), MP4Item("©ART", Text("A1")), MP4Item("©alb", Text("Al1")),

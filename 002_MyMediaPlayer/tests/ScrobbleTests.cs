@@ -1,5 +1,7 @@
 using System;
 using System.Collections.Generic;
+using System.Collections.Specialized;
+using System.Configuration;
 using System.Diagnostics;
 using System.IO;
 using System.Linq;
@@ -8,10 +10,12 @@ using System.Net.Sockets;
 using System.Reflection;
 using System.Text;
 using System.Threading;
+using System.Web;
 using System.Windows.Forms;
 using LastFmLib.API20;
 using LastFmLib.API20.Types;
 using MyMediaPlayer.Net;
+using Un4seen.Bass;
 using Xunit;
 
 namespace MyMediaPlayer.Net.Tests
@@ -51,6 +55,17 @@ namespace MyMediaPlayer.Net.Tests
 
             LastFmLib.General.Settings.BaseHost = new Uri("http://127.0.0.1:" + iPort + "/");
             Settings20.AuthData = new AuthData("0a1b2c3d4e5f60718293a4b5c6d7e8f9", "f9e8d7c6b5a4938271605f4e3d2c1b0a");
+
+            // The form's sign-in reads them from the program's settings (LastFM.LoadSettings), which
+            // the test runner lacks: they are added to the runner's. Mono's System.Web takes the
+            // settings over at the first url encoding that changes a text, as LastFmLib's requests
+            // do, and hands out one set from then on: that is done first, so the set changed is kept.
+            HttpUtility.UrlEncode("a b");
+            NameValueCollection appSettings = ConfigurationManager.AppSettings;
+            typeof(NameObjectCollectionBase).GetProperty("IsReadOnly", BindingFlags.Instance | BindingFlags.NonPublic).SetValue(appSettings, false, null);
+            appSettings["LastFMBaseHost"] = LastFmLib.General.Settings.BaseHost.ToString();
+            appSettings["LastFMApiKey"] = Settings20.AuthData.ApiKey;
+            appSettings["LastFMApiSecret"] = Settings20.AuthData.Secret;
         }
 
         /// <summary>Whether the stand-in printed a line holding the text within the time.</summary>
@@ -106,39 +121,63 @@ namespace MyMediaPlayer.Net.Tests
             Assert.True(server.Printed("error 4:", 5000));
         }
 
-        private static string WriteWave(int iSeconds)
+        [Fact]
+        public void AFailedSignInSwitchesScrobblingOffAgain()
         {
-            // 8 kHz, 8 bit, mono silence
-            string strPath = Path.Combine(Path.GetTempPath(), "ScrobbleTests" + Guid.NewGuid().ToString("N") + ".wav");
-            int iData = 8000 * iSeconds;
+            using (frmMain frm = new frmMain())
+            {
+                typeof(frmMain).GetField("options", BindingFlags.Instance | BindingFlags.NonPublic).SetValue(frm, DefaultLogin("wrong-pw"));
+                ToolStripMenuItem item = (ToolStripMenuItem)typeof(frmMain).GetField("enableAudioscrobblingToolStripMenuItem", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(frm);
+
+                item.Checked = true;
+
+                Assert.False(item.Checked);
+            }
+        }
+
+        /// <summary>
+        /// An mp3 as ffmpeg writes it: ID3v2.3 texts ended by a NUL, then a LAME "Info" frame at
+        /// 64 kbit/s counting the 128 kbit/s mono frames of the given seconds that follow it.
+        /// </summary>
+        private static string WriteMp3(string strTitle, int iSeconds)
+        {
+            string strPath = Path.Combine(Path.GetTempPath(), "ScrobbleTests" + Guid.NewGuid().ToString("N") + ".mp3");
+            int iFrames = iSeconds * 44100 / 1152;
+            MemoryStream msTag = new MemoryStream();
+            foreach (string[] frame in new[] { new[] { "TIT2", strTitle }, new[] { "TPE1", "Quiet Engines" }, new[] { "TALB", "Fieldwork" } })
+            {
+                byte[] aryText = Encoding.ASCII.GetBytes(frame[1] + "\0");
+                msTag.Write(Encoding.ASCII.GetBytes(frame[0]), 0, 4);
+                msTag.Write(new byte[] { 0, 0, 0, (byte)(aryText.Length + 1), 0, 0, 0 }, 0, 7);
+                msTag.Write(aryText, 0, aryText.Length);
+            }
             using (BinaryWriter bw = new BinaryWriter(File.Create(strPath)))
             {
-                bw.Write(Encoding.ASCII.GetBytes("RIFF"));
-                bw.Write(36 + iData);
-                bw.Write(Encoding.ASCII.GetBytes("WAVEfmt "));
-                bw.Write(16);
-                bw.Write((short)1);
-                bw.Write((short)1);
-                bw.Write(8000);
-                bw.Write(8000);
-                bw.Write((short)1);
-                bw.Write((short)8);
-                bw.Write(Encoding.ASCII.GetBytes("data"));
-                bw.Write(iData);
-                bw.Write(new byte[iData]);
+                bw.Write(new byte[] { (byte)'I', (byte)'D', (byte)'3', 3, 0, 0, 0, 0, 0, (byte)msTag.Length });
+                bw.Write(msTag.ToArray());
+                byte[] aryInfo = new byte[208];
+                new byte[] { 0xFF, 0xFB, 0x50, 0xC4 }.CopyTo(aryInfo, 0);
+                Encoding.ASCII.GetBytes("Info").CopyTo(aryInfo, 21);
+                aryInfo[28] = 1;
+                new[] { (byte)(iFrames >> 8), (byte)iFrames }.CopyTo(aryInfo, 31);
+                bw.Write(aryInfo);
+                byte[] aryFrame = new byte[417];
+                new byte[] { 0xFF, 0xFB, 0x90, 0xC4 }.CopyTo(aryFrame, 0);
+                for (int i = 0; i < iFrames; i++)
+                    bw.Write(aryFrame);
             }
             return strPath;
         }
 
-        // Plays a track of the Now Playing list in frmMain, seeks to its end and lets the playback
-        // timer see the end of the track.
+        // Plays a file of the Now Playing list in frmMain, lets its stream reach the end and the
+        // playback timer see it.
         [Theory]
         [InlineData(31, true)]
         [InlineData(30, false)]
         public void OnlyATrackEndingAfterMoreThan30SecondsIsSubmitted(int iSeconds, bool bSubmitted)
         {
-            string strFile = WriteWave(iSeconds);
             string strTitle = "Track of " + iSeconds + " s";
+            string strFile = WriteMp3(strTitle, iSeconds);
             try
             {
                 using (frmMain frm = new frmMain())
@@ -148,18 +187,19 @@ namespace MyMediaPlayer.Net.Tests
 
                     typeof(frmMain).GetField("lastFM", BindingFlags.Instance | BindingFlags.NonPublic).SetValue(frm, LastFM.SignIn(DefaultLogin("alice-pw"), null));
                     ((ToolStripMenuItem)get("enableAudioscrobblingToolStripMenuItem")).Checked = true;
-                    // Title, Artist, Time, Album, Filename
-                    ((ListView)get("lstNowPlaying")).Items.Add(new ListViewItem(new[] { strTitle, "Quiet Engines", "00:" + iSeconds, "Fieldwork", strFile }));
-                    typeof(frmMain).GetField("iCurrentNowPlayingIndexPlaying", BindingFlags.Instance | BindingFlags.NonPublic).SetValue(frm, 0);
-                    call("PlayFile", new object[] { strFile });
-                    TrackBar tbarPosition = (TrackBar)get("tbarPosition");
-                    Assert.Equal(iSeconds, tbarPosition.Maximum);
-                    tbarPosition.Value = tbarPosition.Maximum;
-                    call("tbarPosition_Scroll", new object[] { tbarPosition, EventArgs.Empty });
+                    call("AddFileToNowPlaying", new object[] { strFile });
+                    ListView lstNowPlaying = (ListView)get("lstNowPlaying");
+                    lstNowPlaying.Items[0].Focused = true;
+                    call("lstNowPlaying_DoubleClick", new object[] { lstNowPlaying, EventArgs.Empty });
+                    Assert.Equal(iSeconds.ToString(), lstNowPlaying.Items[0].SubItems[2].Text);
+                    int iStream = (int)get("iCurrentStream");
+                    Bass.BASS_ChannelSetPosition(iStream, Bass.BASS_ChannelGetLength(iStream));
 
                     call("tmrPlayback_Tick", new object[] { frm, EventArgs.Empty });
 
-                    Assert.Equal(bSubmitted, server.Printed("scrobble alice: Quiet Engines - " + strTitle, bSubmitted ? 5000 : 1000));
+                    // the texts as the tag holds them, up to their terminators
+                    Assert.Equal(bSubmitted, server.Printed("artist=Quiet Engines&track=" + strTitle + "&", bSubmitted ? 5000 : 1000));
+                    Assert.Equal(bSubmitted, server.Printed("&album=Fieldwork&duration=" + iSeconds + "&", 1000));
                 }
             }
             finally

@@ -1,11 +1,15 @@
 // Stand-in for the BASS audio library's .NET API (Un4seen.Bass), which is not to be had here.
-// A stream is a handle over a file: its length is the file's real duration, read with TagLib#,
+// A stream is a handle over a file: its length is the file's real duration, read with TagLib#
+// (for an mp3 with a Xing or Info header, from that header's frame count),
 // and its position comes from a clock that BASS_ChannelPlay starts and BASS_ChannelPause or
 // BASS_ChannelStop halts. It makes no sound. Bytes and seconds convert at a fixed rate of
 // 16-bit stereo at 44.1 kHz.
 using System;
 using System.Collections.Generic;
 using System.Diagnostics;
+using System.IO;
+using System.Linq;
+using System.Text;
 
 namespace Un4seen.Bass
 {
@@ -55,7 +59,7 @@ namespace Un4seen.Bass
             try
             {
                 using (TagLib.File f = TagLib.File.Create(file))
-                    tsDuration = f.Properties.Duration;
+                    tsDuration = InfoHeaderDuration(f, file) ?? f.Properties.Duration;
             }
             catch (Exception)
             {
@@ -144,6 +148,34 @@ namespace Un4seen.Bass
                 return false;
             BASS_ChannelPause(handle);
             return true;
+        }
+
+        /// <summary>
+        /// The length that the frame count of an mp3's Xing or LAME "Info" header gives, or null
+        /// without one. TagLib# takes the bitrate of such a file from that header's own frame,
+        /// which need not be the audio's, and so misreads its length.
+        /// </summary>
+        private static TimeSpan? InfoHeaderDuration(TagLib.File f, string file)
+        {
+            TagLib.Mpeg.AudioHeader? header = f.Properties.Codecs.OfType<TagLib.Mpeg.AudioHeader>().Select(h => (TagLib.Mpeg.AudioHeader?)h).FirstOrDefault();
+            if (header == null)
+                return null;
+
+            // the header stands in the data of the first frame, after the frame's side information
+            byte[] data = new byte[64];
+            using (FileStream fs = File.OpenRead(file))
+            {
+                fs.Seek(f.InvariantStartPosition, SeekOrigin.Begin);
+                fs.Read(data, 0, data.Length);
+            }
+            string strData = Encoding.ASCII.GetString(data);
+            int i = Math.Max(strData.IndexOf("Xing"), strData.IndexOf("Info"));
+            if (i < 0 || i + 12 > data.Length || (data[i + 7] & 1) == 0)
+                return null;
+
+            int iFrames = (data[i + 8] << 24) | (data[i + 9] << 16) | (data[i + 10] << 8) | data[i + 11];
+            int iSamplesPerFrame = (header.Value.Version == TagLib.Mpeg.Version.Version1) ? 1152 : 576;
+            return TimeSpan.FromSeconds((double)iFrames * iSamplesPerFrame / header.Value.AudioSampleRate);
         }
 
         private static Channel GetChannel(int handle)

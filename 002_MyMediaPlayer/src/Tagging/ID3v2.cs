@@ -649,25 +649,31 @@ namespace Tagging
         {
             byte encoding = (byte)fs.ReadByte();
             BinaryReader brString;
+            string result = string.Empty;
 
             switch ((TextEncoding)encoding)
             {
                 
                 case TextEncoding.Latin1:
                     brString = new BinaryReader(fs, System.Text.Encoding.UTF7);
-                    return new string(brString.ReadChars(count));
+                    result = new string(brString.ReadChars(count));
+                    break;
                 
                 case TextEncoding.UTF16:
                 case TextEncoding.UTF16BE:
                     brString = new BinaryReader(fs, System.Text.Encoding.Unicode);
-                    string result = new string(brString.ReadChars(count / 2));
-                    return result.Substring(1, result.Length -1);
+                    result = new string(brString.ReadChars(count / 2));
+                    result = result.Substring(1, result.Length -1);
+                    break;
                 
                 case TextEncoding.UTF8:
                     brString = new BinaryReader(fs, System.Text.Encoding.UTF8);
-                    return new string(brString.ReadChars(count));
+                    result = new string(brString.ReadChars(count));
+                    break;
             }
-            return string.Empty;
+            // The text ends at its terminator; what follows it is ignored.
+            int iTerminator = result.IndexOf('\0');
+            return (iTerminator < 0) ? result : result.Substring(0, iTerminator);
         }
 
         protected System.Drawing.Image ReadPicture(BinaryReader br, long iFileSize, string strCoverFilename)

@@ -8,12 +8,16 @@ namespace MyMediaPlayer.Net
         #region "Last.fm"
         /// <summary>
         /// Switching scrobbling on signs in to Last.fm unless already signed in. A failed or
-        /// cancelled sign-in leaves lastFM null, so nothing is submitted.
+        /// cancelled sign-in leaves lastFM null and switches scrobbling off again.
         /// </summary>
         private void enableAudioscrobblingToolStripMenuItem_CheckedChanged(object sender, EventArgs e)
         {
             if ((this.enableAudioscrobblingToolStripMenuItem.Checked == true) && (this.lastFM == null))
+            {
                 this.LastFMSignIn();
+                if (this.lastFM == null)
+                    this.enableAudioscrobblingToolStripMenuItem.Checked = false;
+            }
         }
 
         /// <summary>
