@@ -79,7 +79,7 @@ Public Class SimplePermissionGrantingDialog
         ' Disables OK as well, so after a restart the user must grant access again before closing
         ' with OK.
         ResetButtons()
-        Dim l As Uri = API20.Types.AuthToken.GetPermissionGrantingUrl(m_authToken, Nothing)
+        Dim l As Uri = API20.Types.AuthToken.GetPermissionGrantingUrl(m_authToken, m_authdata)
         ' A new token is only fetched when none is held; later restarts reuse the stored token and
         ' its link.
         If l Is Nothing AndAlso m_authToken Is Nothing Then
@@ -89,7 +89,7 @@ Public Class SimplePermissionGrantingDialog
             gettoken.Start()
             If gettoken.Succeeded Then
                 m_authToken = gettoken.Result
-                l = API20.Types.AuthToken.GetPermissionGrantingUrl(m_authToken, Nothing)
+                l = API20.Types.AuthToken.GetPermissionGrantingUrl(m_authToken, m_authdata)
             Else
                 MsgBox("Failed to retreive an authentication token. Please check your internet connection or try again later!", MsgBoxStyle.Exclamation, "Authentication failed")
             End If

@@ -1,4 +1,6 @@
 Imports System.Net
+Imports System.Reflection
+Imports System.Windows.Forms
 Imports LastFmLib.API20
 Imports LastFmLib.API20.Types
 Imports LastFmLib.General
@@ -30,6 +32,33 @@ Public Class AuthTests
         Assert.Equal("alice", session.Username)
         Assert.Same(session, Settings20.SessionManager.CurrentSession)
         Assert.Same(session, Settings20.CurrentSession)
+    End Sub
+
+    <Fact>
+    Public Sub DialogSignsInWithItsOwnAuthData()
+        Dim saved As AuthData = Settings20.AuthData
+        Settings20.AuthData = Nothing
+        Try
+            Using dlg As New SimplePermissionGrantingDialog(ServerFixture.SeedAuth)
+                Dim part = Function(name As String) CType(GetType(SimplePermissionGrantingDialog).GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), Control)
+                dlg.Show()
+                CType(part("cmdStart"), Button).PerformClick()
+                Using wc As New WebClient
+                    wc.DownloadString(part("txtLink").Text)
+                End Using
+
+                ' The message box that follows the grant is closed as soon as it is up.
+                Using tmr As New Timer With {.Interval = 100}
+                    AddHandler tmr.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot dlg).ToList().ForEach(Sub(f) f.Close())
+                    tmr.Start()
+                    CType(part("cmdAccessGranted"), Button).PerformClick()
+                End Using
+                Assert.True(part("cmdOK").Enabled)
+                Assert.Equal("alice", dlg.Session.Username)
+            End Using
+        Finally
+            Settings20.AuthData = saved
+        End Try
     End Sub
 
     <Fact>
