@@ -125,6 +125,21 @@ namespace MyMediaPlayer.Net.Tests
         }
 
         [Fact]
+        public void PropertiesOfAFileThatIsGoneLeaveItsSizeEmpty()
+        {
+            string strGone = Path.Combine(strSource, "gone.mp3");
+
+            Dictionary<string, string> dictRows;
+            using (frmAudioProperties frm = new frmAudioProperties(strGone))
+            {
+                dictRows = frm.lvwProperties.Items.Cast<System.Windows.Forms.ListViewItem>().ToDictionary(l => l.SubItems[0].Text, l => l.SubItems[1].Text);
+            }
+
+            Assert.Equal("", dictRows["Size"]);
+            Assert.Equal(strGone, dictRows["Filename"]);
+        }
+
+        [Fact]
         public void GroupPropertiesShowOnlyTheValuesAllFilesShare()
         {
             List<string> lstFiles = new List<string>

@@ -205,6 +205,28 @@ namespace MyMediaPlayer.Net.Tests
         }
 
         [Fact]
+        public void AlbumViewCommandsActOnTheTrackSelectedThereAfterTheListHadTheFocus()
+        {
+            AddTwoAlbums();
+            frm.Show();
+            Get<ListView>("lstNowPlaying").Focus();
+            Menu("albumToolStripMenuItem");
+            ctlAlbumItem ctlAlbum = (ctlAlbumItem)Get<FlowLayoutPanel>("fpnlAlbumView").Controls[1];
+            ctlAlbum.Tracks[0].Selected = true;
+            ((ListView)typeof(ctlAlbumItem).GetField("lstTracks", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(ctlAlbum)).Select();
+
+            Menu("mnuMainRemove");
+            Assert.Equal(new[] { "B Two" }, new[] { ctlAlbum.Tracks[0].Text });
+            Assert.Equal(3, Get<ListView>("lstNowPlaying").Items.Count);
+
+            ctlAlbum.Tracks[0].Selected = true;
+            Call("propertiesToolStripMenuItem_Click", null, EventArgs.Empty);
+            Form frmProperties = Application.OpenForms[Application.OpenForms.Count - 1];
+            Assert.Equal("b2.mp3 Properties", frmProperties.Text);
+            frmProperties.Close();
+        }
+
+        [Fact]
         public void ShufflePassesOverTheTracksPlayedLately()
         {
             AddTwoAlbums();
@@ -254,6 +276,30 @@ namespace MyMediaPlayer.Net.Tests
             Assert.Equal(2, ctlArtists.Items.Count);
             typeof(Control).GetMethod("OnClick", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(ctlArtists.Items[1], new object[] { EventArgs.Empty });
             Assert.Equal(new[] { "B One", "B Two" }, new[] { ctlArtists.Tracks[0].Text, ctlArtists.Tracks[1].Text });
+        }
+
+        [Fact]
+        public void ArtistViewShowsThePhotoOfTheArtistsFolderBesideTheProgram()
+        {
+            string strArtists = Path.Combine(Path.GetDirectoryName(Application.ExecutablePath), "artists");
+            bool bMade = !Directory.Exists(strArtists);
+            string strPhoto = Path.Combine(Directory.CreateDirectory(strArtists).FullName, "Bob.jpg");
+            using (Bitmap bmp = new Bitmap(7, 5))
+                bmp.Save(strPhoto, System.Drawing.Imaging.ImageFormat.Jpeg);
+            try
+            {
+                AddTwoAlbums();
+                Menu("artistToolStripMenuItem");
+                ctlArtistsView ctlArtists = Get<ctlArtistsView>("ctlArtistsView");
+                Assert.NotEqual(new Size(7, 5), ((ctlArtistItem)ctlArtists.Items[0]).ArtistPhoto.Size);
+                Assert.Equal(new Size(7, 5), ((ctlArtistItem)ctlArtists.Items[1]).ArtistPhoto.Size);
+            }
+            finally
+            {
+                File.Delete(strPhoto);
+                if (bMade)
+                    Directory.Delete(strArtists);
+            }
         }
 
         [Fact]

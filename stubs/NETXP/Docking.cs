@@ -17,7 +17,8 @@ namespace NETXP.Controls.Docking
         private System.Windows.Forms.Control ctlControl;
 
         /// <summary>
-        /// The view shown in the page, filling it; setting another view takes the old one out.
+        /// The view shown in the page, filling it; setting another view takes the old one out, and
+        /// the focus from it.
         /// </summary>
         public System.Windows.Forms.Control Control
         {
@@ -27,7 +28,13 @@ namespace NETXP.Controls.Docking
                 if (ctlControl == value)
                     return;
                 if (ctlControl != null)
+                {
+                    // A control taken out with the focus would keep it, and the view shown next
+                    // could not take it.
+                    if (ctlControl.ContainsFocus && Parent != null)
+                        Parent.Focus();
                     Controls.Remove(ctlControl);
+                }
                 ctlControl = value;
                 if (ctlControl != null)
                 {

@@ -29,8 +29,8 @@ namespace MyMediaPlayer.Net
         }
 
         /// <summary>
-        /// The values of the rows for one file. The tag's are blank when no tag could be read, and
-        /// the duration when the file can't be opened as a stream.
+        /// The values of the rows for one file. The tag's are blank when no tag could be read, the
+        /// duration when the file can't be opened as a stream, and the size when it is gone.
         /// </summary>
         internal static string[] GetValues(string strFilename)
         {
@@ -58,7 +58,8 @@ namespace MyMediaPlayer.Net
             string[] strValues = new string[strFields.Length];
             strTagValues.CopyTo(strValues, 0);
             strValues[7] = AudioUtils.GetTypeFormat(strFilename);
-            strValues[8] = StringUtils.GetByteFormat(new FileInfo(strFilename).Length);
+            if (File.Exists(strFilename))
+                strValues[8] = StringUtils.GetByteFormat(new FileInfo(strFilename).Length);
             strValues[9] = strDuration;
             strValues[10] = strFilename;
 

@@ -758,7 +758,7 @@ namespace MyMediaPlayer.Net
                 // The artist photo is read from an "artists" folder next to the executable, named
                 // after the artist with a .jpg extension. The artist text goes into the path
                 // unchanged.
-                string strArtistCoverFile = StringUtils.MakeDir(Path.GetDirectoryName(Application.ExecutablePath)) + string.Format(@"artists\{0}.jpg", strArtist);
+                string strArtistCoverFile = Path.Combine(Path.GetDirectoryName(Application.ExecutablePath), "artists", string.Format("{0}.jpg", strArtist));
                 if (File.Exists(strArtistCoverFile))
                     ctlView.ArtistPhoto = System.Drawing.Image.FromFile(strArtistCoverFile);
                 else
@@ -787,7 +787,7 @@ namespace MyMediaPlayer.Net
                 ctlArtistItem ctlView = new ctlArtistItem();
                 ctlView.Artist = strArtist;
 
-                string strArtistCoverFile = StringUtils.MakeDir(Path.GetDirectoryName(Application.ExecutablePath)) + string.Format(@"artists\{0}.jpg", strArtist);
+                string strArtistCoverFile = Path.Combine(Path.GetDirectoryName(Application.ExecutablePath), "artists", string.Format("{0}.jpg", strArtist));
                 if (File.Exists(strArtistCoverFile))
                     ctlView.ArtistPhoto = System.Drawing.Image.FromFile(strArtistCoverFile);
                 else
