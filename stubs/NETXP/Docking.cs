@@ -29,9 +29,11 @@ namespace NETXP.Controls.Docking
                     return;
                 if (ctlControl != null)
                 {
-                    // A control taken out with the focus would keep it, and the view shown next
-                    // could not take it.
-                    if (ctlControl.ContainsFocus && Parent != null)
+                    // A view taken out while it holds the form's focus would keep it (Mono gives
+                    // it back when the menu that switched the view closes), and the view shown
+                    // next could not take it: the tab control takes it instead.
+                    System.Windows.Forms.Form frm = FindForm();
+                    if (frm != null && (frm.ActiveControl == ctlControl || ctlControl.Contains(frm.ActiveControl)))
                         Parent.Focus();
                     Controls.Remove(ctlControl);
                 }
