@@ -47,6 +47,8 @@ Public Class RadioTests
     <Fact>
     Public Sub Client10LogsInTunesStreamsAndNamesTheTrack()
         Dim client As RadioClient = RadioClient.Create(New LastFmUser("carol", New MD5Hash("carol-pw")))
+        Dim changed As New List(Of PlaylistTrack)
+        AddHandler client.TrackChanged, Sub(ByRef t As PlaylistTrack) changed.Add(t)
         Assert.True(client.Login())
         Assert.Equal("jazz Tag Radio", client.ChangeStation(New StationUrl(StationUrlBuilder.GetGlobalTagStation("jazz"))).Name)
         Assert.True(client.FetchPlaylist())
@@ -58,6 +60,8 @@ Public Class RadioTests
         Dim meta As MetaData = client.GetCurrentlyPlayingTrackMetaData()
         Assert.Equal(track.Title, meta.Track)
         Assert.Equal(track.Artist, meta.Artist)
+        Dim second As PlaylistTrack = client.NextTrack()
+        Assert.Equal({track, second}, changed)
     End Sub
 
     <Fact>

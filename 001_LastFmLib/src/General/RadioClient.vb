@@ -211,6 +211,14 @@ Public Class RadioClient
         End If
     End Function
 
+    ''' <summary>
+    ''' Forwards the playlist's TrackChanged to this client's subscribers, passing the same track
+    ''' variable by reference.
+    ''' </summary>
+    Sub Playlist_TrackChanged(ByRef track As LastFmLib.API20.Types.PlaylistTrack) Handles m_playlist.TrackChanged
+        RaiseEvent TrackChanged(track)
+    End Sub
+
 End Class
 
 ''' <summary>
