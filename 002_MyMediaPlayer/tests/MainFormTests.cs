@@ -322,5 +322,18 @@ namespace MyMediaPlayer.Net.Tests
             }
             Assert.True(Directory.Exists(strRegistry));
         }
+
+        [Fact]
+        public void StoredPasswordsComeBackButAreNotKeptAsPlainText()
+        {
+            OptionsManager.SaveToRegistry(new Options { LastFMPassword = "alice-pw" });
+            using (RegistryKey rk = Registry.CurrentUser.OpenSubKey(@"Software\MyMediaPlayer.Net\Last.fm"))
+                Assert.DoesNotContain("alice-pw", (string)rk.GetValue("LastFMPassword"));
+            OptionsManager optionsManager = new OptionsManager();
+            bool bLoaded = optionsManager.LoadFromRegistry();
+            Registry.CurrentUser.DeleteSubKeyTree(@"Software\MyMediaPlayer.Net");
+            Assert.True(bLoaded);
+            Assert.Equal("alice-pw", optionsManager.Options.LastFMPassword);
+        }
     }
 }

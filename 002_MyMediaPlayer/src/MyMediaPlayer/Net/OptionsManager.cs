@@ -1,4 +1,6 @@
 using System;
+using System.Security.Cryptography;
+using System.Text;
 using Microsoft.Win32;
 
 namespace MyMediaPlayer.Net
@@ -77,7 +79,7 @@ namespace MyMediaPlayer.Net
 					// A missing value makes ToString throw on null, which also fails the whole
 					// load.
 					opts.LastFMUsername = rk.GetValue( "LastFMUsername" ).ToString();
-					opts.LastFMPassword = rk.GetValue( "LastFMPassword" ).ToString();
+					opts.LastFMPassword = Unprotect( rk.GetValue( "LastFMPassword" ).ToString() );
 
 					rk.Close();
 
@@ -86,7 +88,7 @@ namespace MyMediaPlayer.Net
 					opts.FlickrAskForLogin = Convert.ToBoolean( rk.GetValue( "FlickrAskForLogin" ) );
 					opts.FlickrUseDefaultLogin = Convert.ToBoolean( rk.GetValue( "FlickrUseDefaultLogin" ) );
 					opts.FlickrUsername = rk.GetValue( "FlickrUsername" ).ToString();
-					opts.FlickrPassword = rk.GetValue( "FlickrPassword" ).ToString();
+					opts.FlickrPassword = Unprotect( rk.GetValue( "FlickrPassword" ).ToString() );
 
 					rk.Close();
 
@@ -95,7 +97,7 @@ namespace MyMediaPlayer.Net
 					opts.PicasaAskForLogin = Convert.ToBoolean( rk.GetValue( "PicasaAskForLogin" ) );
 					opts.PicasaUseDefaultLogin = Convert.ToBoolean( rk.GetValue( "PicasaUseDefaultLogin" ) );
 					opts.PicasaUsername = rk.GetValue( "PicasaUsername" ).ToString();
-					opts.PicasaPassword = rk.GetValue( "PicasaPassword" ).ToString();
+					opts.PicasaPassword = Unprotect( rk.GetValue( "PicasaPassword" ).ToString() );
 
 					rk.Close();
 
@@ -150,7 +152,7 @@ namespace MyMediaPlayer.Net
 				rk.SetValue( "LastFMAskForLogin", options.LastFMAskForLogin );
 				rk.SetValue( "LastFMUseDefaultLogin", options.LastFMUseDefaultLogin );
 				rk.SetValue( "LastFMUsername", options.LastFMUsername );
-				rk.SetValue( "LastFMPassword", options.LastFMPassword );
+				rk.SetValue( "LastFMPassword", Protect( options.LastFMPassword ) );
 				rk.Close();
 			}
 
@@ -161,7 +163,7 @@ namespace MyMediaPlayer.Net
 				rk.SetValue( "FlickrAskForLogin", options.FlickrAskForLogin );
 				rk.SetValue( "FlickrUseDefaultLogin", options.FlickrUseDefaultLogin );
 				rk.SetValue( "FlickrUsername", options.FlickrUsername );
-				rk.SetValue( "FlickrPassword", options.FlickrPassword );
+				rk.SetValue( "FlickrPassword", Protect( options.FlickrPassword ) );
 				rk.Close();
 			}
 
@@ -172,9 +174,22 @@ namespace MyMediaPlayer.Net
 				rk.SetValue( "PicasaAskForLogin", options.PicasaAskForLogin );
 				rk.SetValue( "PicasaUseDefaultLogin", options.PicasaUseDefaultLogin );
 				rk.SetValue( "PicasaUsername", options.PicasaUsername );
-				rk.SetValue( "PicasaPassword", options.PicasaPassword );
+				rk.SetValue( "PicasaPassword", Protect( options.PicasaPassword ) );
 				rk.Close();
 			}
+		}
+
+		/// <summary>
+		/// Passwords are kept encrypted for the current user (base64 of the protected bytes).
+		/// </summary>
+		private static string Protect( string strPassword )
+		{
+			return Convert.ToBase64String( ProtectedData.Protect( Encoding.UTF8.GetBytes( strPassword ), null, DataProtectionScope.CurrentUser ) );
+		}
+
+		private static string Unprotect( string strProtected )
+		{
+			return Encoding.UTF8.GetString( ProtectedData.Unprotect( Convert.FromBase64String( strProtected ), null, DataProtectionScope.CurrentUser ) );
 		}
 	}
 }
