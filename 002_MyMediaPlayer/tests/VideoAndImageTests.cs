@@ -1,4 +1,5 @@
 using System;
+using System.ComponentModel;
 using System.Diagnostics;
 using System.Drawing;
 using System.Drawing.Imaging;
@@ -139,6 +140,20 @@ namespace MyMediaPlayer.Net.Tests
                 Assert.Same(get("ctlImgThumbnailView"), ((NETXP.Controls.Docking.TabPage)get("tabNowPlaying")).Control);
                 Assert.Equal(files, tiles("ctlImgThumbnailView"));
             }
+        }
+
+        [Fact]
+        public void ImageDownloadManager_TellsOfAFailedDownload()
+        {
+            ImageDownloadManager downloads = new ImageDownloadManager();
+            AsyncCompletedEventArgs args = null;
+            ManualResetEvent evtFinished = new ManualResetEvent(false);
+            downloads.DownloadFinished += (sender, e) => { args = e; evtFinished.Set(); };
+
+            downloads.Add(new Uri(Path.Combine(strDir, "missing.jpg")).AbsoluteUri, Path.Combine(strDir, "photo.jpg"));
+
+            Assert.True(evtFinished.WaitOne(10000));
+            Assert.NotNull(args.Error);
         }
     }
 }
