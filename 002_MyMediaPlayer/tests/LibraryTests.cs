@@ -65,20 +65,21 @@ namespace MyMediaPlayer.Net.Tests
         }
 
         [Fact]
-        public void AddTrackToLibrarySkipsATitleAlreadyThere()
+        public void AddTrackToLibrarySkipsATrackAlreadyThere()
         {
             string strFirst = WriteMp3(Path.Combine(strFolder, "first.mp3"), "Same", "Ann");
-            string strSecond = WriteMp3(Path.Combine(strFolder, "second.mp3"), "Same", "Bo");
+            string strCopy = WriteMp3(Path.Combine(strFolder, "copy.mp3"), "Same", "Ann");
+            // the same title by another artist is another song
+            string strOther = WriteMp3(Path.Combine(strFolder, "other.mp3"), "Same", "Bo");
 
             using (frmMain frm = new frmMain())
             {
                 Call(frm, "AddTrackToLibrary", strFirst);
-                Call(frm, "AddTrackToLibrary", strSecond);
+                Call(frm, "AddTrackToLibrary", strCopy);
+                Call(frm, "AddTrackToLibrary", strOther);
 
-                Track track = new TrackDataClassesDataContext().Tracks.Single();
-                Assert.Equal("Ann", track.Artist);
-                Assert.Equal(strFirst, track.Filename);
-                Assert.Equal(1, Field(frm, "iCurrentFilesToLibrary"));
+                Assert.Equal(new[] { strFirst, strOther }, new TrackDataClassesDataContext().Tracks.Select(t => t.Filename).ToList().OrderBy(s => s));
+                Assert.Equal(2, Field(frm, "iCurrentFilesToLibrary"));
             }
         }
 
@@ -107,7 +108,7 @@ namespace MyMediaPlayer.Net.Tests
         }
 
         [Fact]
-        public void EnqueueTakesExactlyTheCtrlSelectedRowsOfTheSearch()
+        public void EnqueueAndPlayTakeExactlyTheCtrlSelectedRowsOfTheSearch()
         {
             string strImport = Path.Combine(strFolder, "import");
             Directory.CreateDirectory(strImport);
@@ -120,20 +121,24 @@ namespace MyMediaPlayer.Net.Tests
             using (frmMain frm = new frmMain())
             {
                 Import(frm, strImport);
+                ListView lstLibrary = (ListView)Field(frm, "lstLibrary");
+                Call(frm, "lstLibrary_CacheVirtualItems", null, new CacheVirtualItemsEventArgs(0, 3));
                 object txtLibrarySearch = Field(frm, "txtLibrarySearch");
                 txtLibrarySearch.GetType().GetProperty("Text").SetValue(txtLibrarySearch, "ann", null);
                 Call(frm, "txtLibrarySearch_KeyDown", null, new KeyEventArgs(Keys.Return));
-                ListView lstLibrary = (ListView)Field(frm, "lstLibrary");
                 Assert.Equal(3, lstLibrary.VirtualListSize);
+                // the rows cached before the search are not shown for it
+                Assert.Equal("A", lstLibrary.Items[0].Text);
                 // the list on screen raises its selection events
                 Assert.NotEqual(IntPtr.Zero, lstLibrary.Handle);
                 lstLibrary.SelectedIndices.Add(0);
                 lstLibrary.SelectedIndices.Add(2);
 
                 Call(frm, "enqueueToolStripMenuItem_Click", null, EventArgs.Empty);
+                Call(frm, "playToolStripMenuItem1_Click", null, EventArgs.Empty);
 
                 ListView lstNowPlaying = (ListView)Field(frm, "lstNowPlaying");
-                Assert.Equal(new[] { strA, strD }, lstNowPlaying.Items.Cast<ListViewItem>().Select(i => i.SubItems[4].Text));
+                Assert.Equal(new[] { strA, strD, strA, strD }, lstNowPlaying.Items.Cast<ListViewItem>().Select(i => i.SubItems[4].Text));
             }
         }
 

@@ -174,7 +174,8 @@ namespace MyMediaPlayer.Net.Tests
         [Theory]
         [InlineData(31, true)]
         [InlineData(30, false)]
-        public void OnlyATrackEndingAfterMoreThan30SecondsIsSubmitted(int iSeconds, bool bSubmitted)
+        [InlineData(32, false, true)]
+        public void OnlyATrackEndingAfterMoreThan30SecondsIsSubmitted(int iSeconds, bool bSubmitted, bool bListCleared = false)
         {
             string strTitle = "Track of " + iSeconds + " s";
             string strFile = WriteMp3(strTitle, iSeconds);
@@ -194,6 +195,8 @@ namespace MyMediaPlayer.Net.Tests
                     Assert.Equal(iSeconds.ToString(), lstNowPlaying.Items[0].SubItems[2].Text);
                     int iStream = (int)get("iCurrentStream");
                     Bass.BASS_ChannelSetPosition(iStream, Bass.BASS_ChannelGetLength(iStream));
+                    if (bListCleared)
+                        call("clearToolStripMenuItem_Click", new object[] { frm, EventArgs.Empty });
 
                     call("tmrPlayback_Tick", new object[] { frm, EventArgs.Empty });
 

@@ -15,10 +15,10 @@ namespace MyMediaPlayer.Net
     public partial class frmMain : Form
     {
         /// <summary>
-        /// Reads the file's tag and, when it is not null and no track with the same title exists,
-        /// inserts a Track row carrying the tag fields, cover art, duration and path. The MP4,
-        /// ID3v2 and APE branches copy the extra fields those tag types expose; any other tag falls
-        /// through to the common fields. A file with no readable tag is ignored.
+        /// Reads the file's tag and, when it is not null and no track with the same title, artist
+        /// and album exists, inserts a Track row carrying the tag fields, cover art, duration and
+        /// path. The MP4, ID3v2 and APE branches copy the extra fields those tag types expose; any
+        /// other tag falls through to the common fields. A file with no readable tag is ignored.
         /// </summary>
         private void AddTrackToLibrary (string strFilename)
         {
@@ -31,10 +31,9 @@ namespace MyMediaPlayer.Net
                     MP4 tagMP4 = (MP4)tag;
 
                     TrackDataClassesDataContext dataContext = new TrackDataClassesDataContext();
-                    // A track counts as already in the library when any row has the same title,
-                    // regardless of artist, album or file. SingleOrDefault throws if the table
-                    // already holds two rows with this title.
-                    Track track = dataContext.Tracks.SingleOrDefault(t => t.Title == tagMP4.Title);
+                    // A track counts as already in the library when a row has the same title,
+                    // artist and album.
+                    Track track = dataContext.Tracks.SingleOrDefault(t => t.Title == tagMP4.Title && t.Artist == tagMP4.Artist && t.Album == tagMP4.Album);
 
                     if (track == null)
                     {
@@ -98,7 +97,7 @@ namespace MyMediaPlayer.Net
                     ID3v2 tagID3v2 = (ID3v2)tag;
 
                     TrackDataClassesDataContext dataContext = new TrackDataClassesDataContext();
-                    Track track = dataContext.Tracks.SingleOrDefault(t => t.Title == tagID3v2.Title);
+                    Track track = dataContext.Tracks.SingleOrDefault(t => t.Title == tagID3v2.Title && t.Artist == tagID3v2.Artist && t.Album == tagID3v2.Album);
 
                     if (track == null)
                     {
@@ -143,7 +142,7 @@ namespace MyMediaPlayer.Net
                     APE tagAPE = (APE)tag;
 
                     TrackDataClassesDataContext dataContext = new TrackDataClassesDataContext();
-                    Track track = dataContext.Tracks.SingleOrDefault(t => t.Title == tagAPE.Title);
+                    Track track = dataContext.Tracks.SingleOrDefault(t => t.Title == tagAPE.Title && t.Artist == tagAPE.Artist && t.Album == tagAPE.Album);
 
                     if (track == null)
                     {
@@ -180,7 +179,7 @@ namespace MyMediaPlayer.Net
                 else
                 {
                     TrackDataClassesDataContext dataContext = new TrackDataClassesDataContext();
-                    Track track = dataContext.Tracks.SingleOrDefault(t => t.Title == tag.Title);
+                    Track track = dataContext.Tracks.SingleOrDefault(t => t.Title == tag.Title && t.Artist == tag.Artist && t.Album == tag.Album);
 
                     if (track == null)
                     {
@@ -232,15 +231,17 @@ namespace MyMediaPlayer.Net
 
         /// <summary>
         /// Adds every existing file listed in the playlist. Entries that are themselves playlists
-        /// are loaded recursively, so a playlist that lists itself, directly or through others,
-        /// never ends.
+        /// are loaded recursively; a playlist already being loaded, listed by itself directly or
+        /// through others, is skipped.
         /// </summary>
         private void AddPlaylistToLibrary (string strPlaylist)
         {
             Playlist playlist = PlaylistUtils.LoadPlaylist(strPlaylist);
+            string strFullPath = Path.GetFullPath(strPlaylist);
 
-            if (playlist != null)
+            if (playlist != null && !this.lstPlaylistsLoading.Contains(strFullPath))
             {
+                this.lstPlaylistsLoading.Add(strFullPath);
                 for (int i = 0; i < playlist.Count; i++)
                 {
                     string strTrack = playlist[i].Filename;
@@ -259,6 +260,7 @@ namespace MyMediaPlayer.Net
                             this.AddTrackToLibrary(strTrack);
                     }
                 }
+                this.lstPlaylistsLoading.Remove(strFullPath);
             }
         }
 

@@ -886,10 +886,11 @@ namespace MyMediaPlayer.Net
 				if (this.tbarPosition.Value >= this.tbarPosition.Maximum)
 				{
 					// Scrobbling happens only from the Now Playing list view, because the artist,
-					// title, length and album are read from that list's subitems. Tracks of 30
-					// seconds or shorter are never submitted.
+					// title, length and album are read from that list's subitems; a track cleared
+					// from the list is not submitted. Tracks of 30 seconds or shorter are never
+					// submitted.
 					if ((this.enableAudioscrobblingToolStripMenuItem.Checked == true) && (this.lastFM != null) &&
-						(this.tabNowPlaying.Control == this.lstNowPlaying) && (position > 30))
+						(this.tabNowPlaying.Control == this.lstNowPlaying) && (position > 30) && (this.iCurrentNowPlayingIndexPlaying >= 0))
 					{
 						this.lastFM.SubmitTrack(this.lstNowPlaying.Items[this.iCurrentNowPlayingIndexPlaying].SubItems[1].Text,
 												this.lstNowPlaying.Items[this.iCurrentNowPlayingIndexPlaying].SubItems[0].Text,

@@ -34,6 +34,7 @@ namespace MyMediaPlayer.Net
         private int iLibrarySelectionEndIndex = -1;
         private int iLibraryLastSelectedIndex = -1;
         private int iCurrentFilesToLibrary = 0;
+        private List<string> lstPlaylistsLoading = new List<string>();
 
         private frmFindSong frmFindSong = new frmFindSong();
         private LastFM lastFM = null;
