@@ -38,7 +38,7 @@ namespace MyMediaPlayer.Net.Tests
         [InlineData(".m3u", true, "#EXTM3U\n#EXTINF:215,Song A\na.mp3\nsub/b c.mp3\n/music/c.mp3\n")]
         [InlineData(".txt", false, "a.mp3\nsub/b c.mp3\n/music/c.mp3\n")]
         [InlineData(".ram", false, "# made by hand\na.mp3\nsub/b c.mp3#start\n\n/music/c.mp3\n")]
-        [InlineData(".pls", true, "[playlist]\nFile1=a.mp3\nTitle1=Song A\nLength1=215\nFile2=sub/b c.mp3\nFile3=/music/c.mp3\nNumberOfEntries=3\nVersion=2\n")]
+        [InlineData(".pls", true, "[playlist]\nFile1=a.mp3\nTitle1=Song A\nLength1=215\nFile2=sub/b c.mp3\nFile3=/music/c.mp3\nNumberOfEntries=3\nVersion=2\nVersion=2\n")]
         [InlineData(".mpcpl", false, "MPCPLAYLIST\n1,type,0\n1,filename,a.mp3\n2,type,0\n2,filename,sub/b c.mp3\n3,type,0\n3,filename,/music/c.mp3\n")]
         [InlineData(".b4s", true, "<?xml version=\"1.0\" encoding='UTF-8' standalone=\"yes\"?>\n<WinampXML>\n<playlist num_entries=\"3\" label=\"Mix\">\n"
             + "<entry Playstring=\"file:a.mp3\"><Name>Song A</Name><Length>215000</Length></entry>\n"
@@ -66,6 +66,18 @@ namespace MyMediaPlayer.Net.Tests
             string strCopy = Path.Combine(strDir, "copy" + strExt);
             ply.Save(strCopy);
             Assert.Equal(expected, Describe(PlaylistUtils.LoadPlaylist(strCopy)));
+        }
+
+        [Fact]
+        public void Playlist_KeepsCommasOfPaths_AndSavesFilesBelowItsFolderRelativeToIt()
+        {
+            string strFile = Path.Combine(strDir, "list.mpcpl");
+            File.WriteAllText(strFile, "MPCPLAYLIST\n1,filename," + Path.Combine(strDir, "sub", "Hello, World.mp3") + "\n2,filename,/music/c.mp3\n");
+            Playlist ply = PlaylistUtils.LoadPlaylist(strFile);
+
+            ply.Save(strFile);
+            Assert.Equal(new[] { "sub/Hello, World.mp3", "/music/c.mp3" }, Describe(PlaylistUtils.LoadPlaylist(strFile)));
+            Assert.Equal("sub/Hello, World.mp3", StringUtils.GetRelativePath(strDir + "/", Path.Combine(strDir, "sub", "Hello, World.mp3")));
         }
 
         #endregion

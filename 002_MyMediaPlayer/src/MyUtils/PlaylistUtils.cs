@@ -118,6 +118,7 @@ namespace MyUtils
 						break;
 					case ".wpl":
 						ply = new WindowsMediaPlayer();
+						IsSaved = true;
 						break;
 					case ".asx":
 					case ".wax":

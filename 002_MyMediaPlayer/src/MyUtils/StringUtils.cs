@@ -641,14 +641,15 @@ namespace MyUtils
         }
 
         /// <summary>
-        /// Counts the drive as a segment, plus one per separator. A trailing separator and a "://"
-        /// each take one off, but the count never goes below 1.
+        /// Counts the drive, or the root of a path that starts with a separator, as a segment, plus
+        /// one per separator. A trailing separator and a "://" each take one off, but the count
+        /// never goes below 1.
         /// </summary>
         public static uint GetNumSegments(string strFullPath)
         {
             uint iCount = 0;
             strFullPath = strFullPath.Trim();
-            if (strFullPath.IndexOf(":") > 0)
+            if (strFullPath.IndexOf(":") > 0 || strFullPath.StartsWith("\\") || strFullPath.StartsWith("/"))
                 iCount++;
 
             int i = 0;
@@ -664,7 +665,7 @@ namespace MyUtils
                     iCount++;
                     iPos = i + 1;
                 }
-            } while (i > 0);
+            } while (i >= 0);
 
             if (strFullPath.EndsWith("\\") || strFullPath.EndsWith("/"))
             {
@@ -738,7 +739,7 @@ namespace MyUtils
                         break;
                     }
                 }
-            } while (iPos > 1);
+            } while (iPos > 0);
 
             if (iSegment > iCount)
             {
@@ -747,7 +748,7 @@ namespace MyUtils
                 // this allows me to fix a path such as c:\
                 // which is currently an "invalid" path whereas c:\bluh\ is valid, because the
                 // first forward slash is missing in the first case
-                if (!strFullPath.EndsWith("\\") || strFullPath.EndsWith("/"))
+                if (!(strFullPath.EndsWith("\\") || strFullPath.EndsWith("/")))
                 {
                     // my guess is that its an invalid path
                     iStart = iEnd;
@@ -939,8 +940,9 @@ namespace MyUtils
                 if (iLastSegment >= 0)
                 {
 
-                    // make sure they are adjacent before we agree on a path
-                    if (iLastSegment == iMinSegments - 1)
+                    // make sure they are adjacent before we agree on a path: the parent's last
+                    // segment is its file name, or the child lies inside the parent folder
+                    if (iLastSegment >= iMinSegments - 1)
                     {
                         string strChildSegment = string.Empty;
                         for (int i = iLastSegment; i < iMaxSegments; i++)

@@ -65,7 +65,7 @@ namespace Playlists
 						}
 						
 						// Lines without '=' and pairs with an empty name or value are dropped;
-						// duplicates are all kept.
+						// of a repeated name the last value is kept.
 						if ( strName.Length>0 && strValue.Length>0 )
 							lstSections[iIndex].Add( strName, strValue );
 					}

@@ -20,9 +20,8 @@ namespace Playlists
 		/// </summary>
 		public void Add(string Name, string Value)
 		{
-			// Dictionary.Add throws ArgumentException when the name is already in the section, so
-			// a repeated key cannot be added twice.
-			lstValues.Add(Name, Value);
+			// A name already in the section takes the later value.
+			lstValues[Name] = Value;
 		}
 
 		/// <summary>

@@ -25,11 +25,12 @@ namespace Playlists
                     while ((s4 = w.ReadLine()) != null)
                     {
                         // not sure if I'll need the other data
-                        string[] info1 = s4.Split(new char[] { ',' });
+                        // the path, the third field, may hold commas itself
+                        string[] info1 = s4.Split(new char[] { ',' }, 3);
 
                         string newerpath = "";
                         // we need to grab the new path
-                        if (info1[1].ToLower() == "filename")
+                        if (info1.Length == 3 && info1[1].ToLower() == "filename")
                         {
                             // relative path breaks the implementation
                             newerpath = info1[2];

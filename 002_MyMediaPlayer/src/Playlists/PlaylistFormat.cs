@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Linq;
 
 namespace Playlists
 {
@@ -13,13 +14,13 @@ namespace Playlists
             int iNumberOfTracks;
             try
             {
-                // If NumberOfEntries fails to convert, the count falls back to every key in the
-                // first section. Title and Length keys are counted too.
+                // If NumberOfEntries fails to convert, the count falls back to the File keys
+                // in the first section.
                 iNumberOfTracks = Convert.ToInt32(ini.Sections[0].Values["NumberOfEntries"]);
             }
             catch
             {
-                iNumberOfTracks = ini.Sections[0].Values.Count;
+                iNumberOfTracks = ini.Sections[0].Values.Keys.Count(k => k.StartsWith("File"));
             }
 
             for (int i = 0, iTrack = 1; iTrack <= iNumberOfTracks; i++, iTrack++)
