@@ -85,6 +85,8 @@ namespace MyMediaPlayer.Net.Tests
         private static byte[] Aiff(string strId, string s) { return Cat(Text(strId), BE(s.Length), Text(s)); }
         private static byte[] MP4Item(string strId, byte[] data) { return Atom(strId, Atom("data", BE(1), BE(0), data)); }
         private static byte[] ID3Frame(string strId, string s) { return Cat(Text(strId), BE(s.Length + 1), new byte[3], Text(s)); }
+        private static byte[] Syncsafe(int i) { return BE((i & 0x7F) | (i & 0x3F80) << 1 | (i & 0x1FC000) << 2); }
+        private static byte[] ID3v24Frame(string strId, params byte[][] body) { byte[] b = Cat(body); return Cat(Text(strId), Syncsafe(b.Length), new byte[2], b); }
         private static byte[] Vorbis(string s) { return Cat(LE(s.Length), Text(s)); }
         private static byte[] APEItem(string strKey, string s, int iFlags = 0) { byte[] v = Encoding.UTF8.GetBytes(s); return Cat(LE(v.Length), LE(iFlags), Text(strKey + "\0"), v); }
         private static byte[] UTF16(string s) { return Encoding.Unicode.GetBytes(s + "\0"); }
@@ -163,6 +165,22 @@ namespace MyMediaPlayer.Net.Tests
             // a 6 byte "disk" is read without losing the item after it
             MP4 mp4 = (MP4)TaggingUtils.LoadTag(WriteFile("song.m4a", MakeTaggedFile(".m4a")));
             Assert.Equal("1/2 Rock", mp4.DiscNum + "/" + mp4.NumDiscs + " " + mp4.Genre);
+        }
+
+        [Fact]
+        public void LoadTag_ReadsTheFieldsTheLibraryTakesFromID3v2()
+        {
+            // v2.4: an extended header, syncsafe sizes, texts in UTF-8 and Latin-1, a picture of type Other larger than 127 bytes
+            byte[] frames = Cat(ID3v24Frame("TIT2", new byte[] { 3 }, Encoding.UTF8.GetBytes("Café del Mar")), ID3v24Frame("TPE1", new byte[1], Text("Florence + the Machine")),
+                ID3v24Frame("TIT1", new byte[1], Text("Chill")), ID3v24Frame("TCON", new byte[1], Text("Pop")), ID3v24Frame("COMM", new byte[] { 3 }, Encoding.UTF8.GetBytes("eng\0Remastered in Reykjavík")),
+                ID3v24Frame("APIC", new byte[1], Text("image/png\0"), new byte[130]), ID3v24Frame("TALB", new byte[1], Text("Al1")));
+            ID3v2 id3 = (ID3v2)TaggingUtils.LoadTag(WriteFile("v24.mp3", Cat(Text("ID3"), new byte[] { 4, 0, 0x40 }, Syncsafe(frames.Length + 6), Syncsafe(6), new byte[] { 1, 0 }, frames, new byte[68])));
+            Assert.Equal("Café del Mar|Florence + the Machine|Al1|Pop|Remastered in Reykjavík", string.Join("|", id3.Title, id3.Artist, id3.Album, id3.Genre, id3.Comments));
+
+            // a file cut off inside its tag gives the frames before the cut
+            System.Threading.Tasks.Task<Tag> load = System.Threading.Tasks.Task.Run(() => TaggingUtils.LoadTag(WriteFile("cut.mp3", MakeTaggedFile(".mp3").Take(36).ToArray())));
+            Assert.True(load.Wait(5000));
+            Assert.Equal("T1|A1", load.Result.Title + "|" + load.Result.Artist);
         }
 
         [Fact]

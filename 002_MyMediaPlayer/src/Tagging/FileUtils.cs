@@ -24,6 +24,13 @@ namespace Tagging
 			return (uint)((bytes[0] << 24) + (bytes[1] << 16) + (bytes[2] << 8) + bytes[3]);
 		}
 		/// <summary>
+		/// Reads a syncsafe integer, 7 bits in each byte. For example, 0x00000201 becomes 0x101.
+		/// </summary>
+		public static uint FromSyncsafe(uint uinteger)
+		{
+			return ((uinteger >> 3) & 0x0FE00000) | ((uinteger >> 2) & 0x001FC000) | ((uinteger >> 1) & 0x00003F80) | (uinteger & 0x7F);
+		}
+		/// <summary>
 		/// Swap a 64 bit integer
 		/// </summary>
 		public static long SwapInt64(long i)

@@ -12,10 +12,10 @@ namespace Tagging
         [Flags]
         private enum HeaderFlags 
         {
-            Unsynchronisation = 1,
-            ExtendedHeader = 2,
-            Experimental = 4,
-            Footer = 8
+            Unsynchronisation = 0x80,
+            ExtendedHeader = 0x40,
+            Experimental = 0x20,
+            Footer = 0x10
         }
 
         private enum TextEncoding
@@ -367,11 +367,13 @@ namespace Tagging
                 byte majorVersion = br.ReadByte(); // Major VERSION # of the tag. (If this was 4, it's an ID3v2.4 tag) 
                 byte revisionNum = br.ReadByte(); // ReVISION # of tag - easier code reading if we read it.
                 byte headerFlags = br.ReadByte(); // Header flags.
-                uint tagSize = FileUtils.SwapUInt32(br.ReadUInt32());
+                uint tagSize = FileUtils.FromSyncsafe(FileUtils.SwapUInt32(br.ReadUInt32()));
                 if ((headerFlags & (byte)HeaderFlags.ExtendedHeader) == (byte)HeaderFlags.ExtendedHeader)
                 {
                     //EXTENDED HEADER SKIPPER - BETWEEN HEADER + FRAMES
-                    uint iExtendedHeaderLength = br.ReadUInt32();
+                    uint iExtendedHeaderLength = FileUtils.SwapUInt32(br.ReadUInt32());
+                    if (majorVersion == 4)
+                        iExtendedHeaderLength = FileUtils.FromSyncsafe(iExtendedHeaderLength) - 4;
                     fs.Seek(iExtendedHeaderLength, SeekOrigin.Current);
                 }
 
@@ -381,6 +383,8 @@ namespace Tagging
                     {
                         char[] frameID = br.ReadChars(4); // A frame is 4 chars - compare later.
                         int iFrameSize = (int)FileUtils.SwapUInt32(br.ReadUInt32());
+                        if (majorVersion == 4)
+                            iFrameSize = (int)FileUtils.FromSyncsafe((uint)iFrameSize);
 
                         byte flag1 = br.ReadByte(); // 2 bytes for a flag (not really, we don't need to pare this)
                         byte flag2 = br.ReadByte();
@@ -391,7 +395,7 @@ namespace Tagging
                             break;
                         }
 
-                        if (IsFrameEquals(frameID, "TIT1"))
+                        if (IsFrameEquals(frameID, "TCON"))
                         {
                             strGenre = ReadFrameString(fs, iFrameSize - 1);
                         }
@@ -503,7 +507,7 @@ namespace Tagging
                             switch ((TextEncoding)encoding)
                             {
                                 case TextEncoding.Latin1:
-                                    brComment = new BinaryReader(fs, System.Text.Encoding.UTF7);
+                                    brComment = new BinaryReader(fs, System.Text.Encoding.GetEncoding("iso-8859-1"));
   
                                     desc = FileUtils.ReadTerminatedString(brComment);
                                     strComments = new string(brComment.ReadChars(iFrameSize - desc.Length - 4 - 1));
@@ -518,7 +522,7 @@ namespace Tagging
                                     brComment = new BinaryReader(fs, System.Text.Encoding.UTF8);
 
                                     desc = FileUtils.ReadTerminatedString(brComment);
-                                    strComments = new string(brComment.ReadChars(iFrameSize - desc.Length - 4 - 1));
+                                    strComments = System.Text.Encoding.UTF8.GetString(brComment.ReadBytes(iFrameSize - System.Text.Encoding.UTF8.GetByteCount(desc) - 4 - 1));
                                     break;
                             }
                         }
@@ -543,14 +547,14 @@ namespace Tagging
                             switch ((TextEncoding)encoding)
                             {
                                 case TextEncoding.Latin1:
-                                    brPicture = new BinaryReader(fs, System.Text.Encoding.UTF7);
+                                    brPicture = new BinaryReader(fs, System.Text.Encoding.GetEncoding("iso-8859-1"));
 
                                     mimeType = FileUtils.ReadTerminatedString(brPicture);
                                     picType = br.ReadByte();
                                     desc = FileUtils.ReadTerminatedString(brPicture);
 
                                     if (mimeType.ToLower().StartsWith("image/"))
-                                        coverImage = Path.ChangeExtension(coverImage, mimeType.Substring(6));
+                                        coverImage = Path.ChangeExtension(coverImage, StringUtils.ValidateFilename(mimeType.Substring(6)));
 
                                     long pictureBytesStart = fs.Position;
                                     long pictureBytesLength = iFrameSize - (pictureBytesStart - pictureStart);
@@ -572,6 +576,9 @@ namespace Tagging
                                         case PictureType.Artist:
                                             imgArtist = ReadPicture(br, pictureBytesLength, coverImage);
                                             break;
+                                        default:
+                                            fs.Seek(pictureBytesLength, SeekOrigin.Current);
+                                            break;
                                     }
                                     break;
 
@@ -588,7 +595,7 @@ namespace Tagging
                                     desc = FileUtils.ReadTerminatedString(brPicture);
 
                                     if (mimeType.ToLower().StartsWith("image/"))
-                                        coverImage = Path.ChangeExtension(coverImage, mimeType.Substring(6));
+                                        coverImage = Path.ChangeExtension(coverImage, StringUtils.ValidateFilename(mimeType.Substring(6)));
 
                                     pictureBytesStart = fs.Position;
                                     pictureBytesLength = iFrameSize - (pictureBytesStart - pictureStart);
@@ -610,6 +617,9 @@ namespace Tagging
                                         case PictureType.Artist:
                                             imgArtist = ReadPicture(br, pictureBytesLength, coverImage);
                                             break;
+                                        default:
+                                            fs.Seek(pictureBytesLength, SeekOrigin.Current);
+                                            break;
                                     }
                                     break;
                             }                            
@@ -623,6 +633,10 @@ namespace Tagging
                             //WHERE NOT USING THIS INFO, SO WE SKIP OVER
                             fs.Seek(iFrameSize, SeekOrigin.Current); // Skip this frame.
                         }
+                    }
+                    catch (EndOfStreamException)
+                    {
+                        break;
                     }
                     catch
                     {
@@ -655,20 +669,24 @@ namespace Tagging
             {
                 
                 case TextEncoding.Latin1:
-                    brString = new BinaryReader(fs, System.Text.Encoding.UTF7);
+                    brString = new BinaryReader(fs, System.Text.Encoding.GetEncoding("iso-8859-1"));
                     result = new string(brString.ReadChars(count));
                     break;
                 
                 case TextEncoding.UTF16:
-                case TextEncoding.UTF16BE:
                     brString = new BinaryReader(fs, System.Text.Encoding.Unicode);
                     result = new string(brString.ReadChars(count / 2));
                     result = result.Substring(1, result.Length -1);
                     break;
+
+                case TextEncoding.UTF16BE:
+                    brString = new BinaryReader(fs, System.Text.Encoding.BigEndianUnicode);
+                    result = new string(brString.ReadChars(count / 2));
+                    break;
                 
                 case TextEncoding.UTF8:
                     brString = new BinaryReader(fs, System.Text.Encoding.UTF8);
-                    result = new string(brString.ReadChars(count));
+                    result = System.Text.Encoding.UTF8.GetString(brString.ReadBytes(count));
                     break;
             }
             // The text ends at its terminator; what follows it is ignored.
@@ -691,12 +709,13 @@ namespace Tagging
             BinaryWriter brImage = null;
             try
             {
-                fs = File.OpenWrite(strCoverFilename);
+                fs = File.Create(strCoverFilename);
                 brImage = new BinaryWriter(fs);
                 brImage.Write(bImage);
             }
             catch
             {
+                return null;
             }
             finally
             {
