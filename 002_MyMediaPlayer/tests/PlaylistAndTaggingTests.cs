@@ -101,7 +101,8 @@ namespace MyMediaPlayer.Net.Tests
                     return Cat(Text("ID3"), new byte[] { 3, 0, 0 }, BE(frames.Length), frames, new byte[] { 0xFF, 0xFB, 0x90, 0x00 }, new byte[64]); // no padding: the last frame ends the tag
                 case ".m4a":
                     byte[] ilst = Atom("ilst", MP4Item("©nam", Text("T1")), MP4Item("©ART", Text("A1")), MP4Item("©alb", Text("Al1")),
-                        MP4Item("trkn", new byte[] { 0, 0, 0, 3, 0, 9, 0, 0 }), MP4Item("disk", new byte[] { 0, 0, 0, 1, 0, 2 }), MP4Item("©gen", Text("Rock")));
+                        MP4Item("trkn", new byte[] { 0, 0, 0, 3, 0, 9, 0, 0 }), MP4Item("disk", new byte[] { 0, 0, 0, 1, 0, 2 }), MP4Item("tmpo", BE(120, 2)),
+                        MP4Item("©day", Text("2004-05-01")), MP4Item("©wrt", Encoding.UTF8.GetBytes("Dvořák + Suk")), MP4Item("©gen", Text("Rock")));
                     byte[] meta = Atom("meta", BE(0), Atom("hdlr", BE(0), BE(0), Text("mdirappl"), new byte[9]), ilst, Atom("free", new byte[8]));
                     return Cat(Atom("ftyp", Text("M4A "), BE(0), Text("M4A mp42")), Atom("mdat", new byte[16]), Atom("moov", Atom("mvhd", new byte[100]), Atom("udta", meta)));
                 case ".flac":
@@ -162,9 +163,9 @@ namespace MyMediaPlayer.Net.Tests
             Assert.Equal("1/2 2001 Rock C1 Co1 (c) P1 S1", string.Join(" ", ape.DiscNum + "/" + ape.NumDiscs, ape.Year, ape.Genre, ape.Comments,
                 ape.Composer, ape.Copyright, ape.Publisher, ape.TitleDescription));
 
-            // a 6 byte "disk" is read without losing the item after it
+            // a 6 byte "disk" and a 2 byte "tmpo" are read without losing the items after them; the year of a date; UTF-8 text
             MP4 mp4 = (MP4)TaggingUtils.LoadTag(WriteFile("song.m4a", MakeTaggedFile(".m4a")));
-            Assert.Equal("1/2 Rock", mp4.DiscNum + "/" + mp4.NumDiscs + " " + mp4.Genre);
+            Assert.Equal("1/2 120 2004 Dvořák + Suk Rock", string.Join(" ", mp4.DiscNum + "/" + mp4.NumDiscs, mp4.BPM, mp4.Year, mp4.Composer, mp4.Genre));
         }
 
         [Fact]

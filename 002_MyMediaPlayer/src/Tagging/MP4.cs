@@ -36,10 +36,9 @@ namespace Tagging
         public override void Load(string Filename)
         {
             FileStream fs = System.IO.File.OpenRead(Filename);
-            // UTF-7 means ReadChars yields one char per byte for plain ASCII, so tag strings line
-            // up with byte lengths; the four-character atom names are read through the same
-            // encoding.
-            BinaryReader r = new BinaryReader(fs, Encoding.UTF7);
+            // Latin-1 gives one char per byte, so the four-character atom names read as written
+            // (© is 0xA9); tag texts are UTF-8 and are decoded from their bytes.
+            BinaryReader r = new BinaryReader(fs, Encoding.GetEncoding("iso-8859-1"));
 
             while (fs.Position < fs.Length)
             {
@@ -50,10 +49,10 @@ namespace Tagging
                     UInt64 atomLen = FileUtils.SwapUInt32(r.ReadUInt32());
                     UInt32 atomTag = r.ReadUInt32();
 
-                    // A size of 1 means a 64-bit extended size follows. That value is read without
-                    // swapping, so it is not big-endian-corrected like the 32-bit size.
+                    // A size of 1 means a 64-bit extended size follows; its 8 bytes are taken off,
+                    // so the size counts an 8-byte header like the others.
                     if (atomLen == 1)
-                        atomLen = r.ReadUInt64();
+                        atomLen = (UInt64)FileUtils.SwapInt64(r.ReadInt64()) - 8;
 
                     // A size of 0 means the atom runs to end of file; parsing stops there.
                     if (atomLen == 0)
@@ -114,27 +113,26 @@ namespace Tagging
                                 switch (ilstAtomTag.ToLower())
                                 {
                                     case "©alb":
-                                        strAlbum = new string(r.ReadChars(GetPayloadLength(fs, dataAtomLen)));
+                                        strAlbum = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
                                         break;
                                     case "©art":
-                                        strArtist = new string(r.ReadChars(GetPayloadLength(fs, dataAtomLen)));
+                                        strArtist = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
                                         break;
                                     case "aart":
-                                        strAlbumArtist = new string(r.ReadChars(GetPayloadLength(fs, dataAtomLen)));
+                                        strAlbumArtist = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
                                         break;
                                     case "©cmt":
-                                        strComments = new string(r.ReadChars(GetPayloadLength(fs, dataAtomLen)));
+                                        strComments = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
                                         break;
                                     case "©day":
-                                        // Convert.ToInt32 throws on dates such as "2004-05-01",
-                                        // and that exception is not one of those caught below.
-                                        iYear = Convert.ToInt32(new string(r.ReadChars(GetPayloadLength(fs, dataAtomLen))));
+                                        // The year leads a date such as "2004-05-01".
+                                        iYear = Convert.ToInt32(MyUtils.StringUtils.GetFirstInteger(Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)))));
                                         break;
                                     case "©nam":
-                                        strTitle = new string(r.ReadChars(GetPayloadLength(fs, dataAtomLen)));
+                                        strTitle = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
                                         break;
                                     case "©gen":
-                                        strGenre = new string(r.ReadChars(GetPayloadLength(fs, dataAtomLen)));
+                                        strGenre = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
                                         break;
                                     case "trkn": //Track $x of $y, as 16 bit numbers after 2 empty bytes
                                         iTrackNum = (int)FileUtils.SwapUInt32(r.ReadUInt32());
@@ -147,22 +145,22 @@ namespace Tagging
                                         fs.Seek(dataAtomLen - 16 - 6, SeekOrigin.Current);
                                         break;
                                     case "©wrt":
-                                        strComposer = new string(r.ReadChars(GetPayloadLength(fs, dataAtomLen)));
+                                        strComposer = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
                                         break;
                                     case "©too":
-                                        strEncodedBy = new string(r.ReadChars(GetPayloadLength(fs, dataAtomLen)));
+                                        strEncodedBy = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
                                         break;
                                     case "tmpo":
-                                        iBPM = r.ReadByte();
+                                        iBPM = FileUtils.SwapUInt16(r.ReadUInt16());
                                         break;
                                     case "cprt":
-                                        strCopyright = new string(r.ReadChars(GetPayloadLength(fs, dataAtomLen)));
+                                        strCopyright = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
                                         break;
                                     case "desc":
-                                        strDescription = new string(r.ReadChars(GetPayloadLength(fs, dataAtomLen)));
+                                        strDescription = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
                                         break;
                                     case "©lyr":
-                                        strLyrics = new string(r.ReadChars(GetPayloadLength(fs, dataAtomLen)));
+                                        strLyrics = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
                                         break;
                                     case "covr":
                                         int coverLen = GetPayloadLength(fs, dataAtomLen);
@@ -179,11 +177,11 @@ namespace Tagging
                                         BinaryWriter w = null;
                                         try
                                         {
-                                            fsCover = File.OpenWrite(strCoverPath);
+                                            fsCover = File.Create(strCoverPath);
                                             w = new BinaryWriter(fsCover);
                                             w.Write(data);
                                         }
-                                        catch { }
+                                        catch { break; }
                                         finally
                                         {
                                             if (w != null) w.Close();
@@ -192,7 +190,7 @@ namespace Tagging
 
                                         // Image.FromFile keeps the file locked while the Image is
                                         // alive, so a later load writing the same name fails its
-                                        // write silently.
+                                        // write and leaves the cover unset.
                                         imgCover = Image.FromFile(strCoverPath);
                                         break;
                                     case "----":
