@@ -175,6 +175,14 @@ namespace MyMediaPlayer.Net.Tests
             Assert.Null(TaggingUtils.LoadTag(Path.Combine(strDir, "missing.flac")));
         }
 
+        [Fact]
+        public void LoadTag_LetsGoOfAFileItCannotRead()
+        {
+            // a file cut short can be written again once its load has failed
+            Assert.Null(TaggingUtils.LoadTag(WriteFile("cut.wma", MakeTaggedFile(".wma").Take(60).ToArray())));
+            WriteFile("cut.wma", new byte[0]);
+        }
+
         #endregion
     }
 }

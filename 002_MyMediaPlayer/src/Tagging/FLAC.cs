@@ -104,126 +104,131 @@ namespace Tagging
 			FileStream fs = File.OpenRead( Filename );
 			BinaryReader br = new BinaryReader( fs, System.Text.Encoding.UTF8 );
 
-			// check for fourcc
-			string fourcc = new String(br.ReadChars(4));
-			if ( fourcc=="fLaC" )
+			try
 			{
-				// read all the blocks
-				while ( fs.Position < fs.Length )
+				// check for fourcc
+				string fourcc = new String(br.ReadChars(4));
+				if ( fourcc=="fLaC" )
 				{
-					// The top bit of this header byte marks the last metadata block; it is
-					// masked off below, so a last-block VorbisComment is still read.
-					byte blockType = br.ReadByte();
-					// The block length is a 24-bit big-endian value, unlike the little-endian
-					// 32-bit lengths inside the comment block.
-					uint blockLength = FileUtils.ReadUInt24( fs );
-
-					switch ( (BlockTypes)(blockType & 0x7F) )
+					// read all the blocks
+					while ( fs.Position < fs.Length )
 					{
-						case BlockTypes.VorbisComment:
-							{
-								uint vendorStringLength = br.ReadUInt32();
-								string vendorString = new String(br.ReadChars(BoundedLength( fs, vendorStringLength )));
+						// The top bit of this header byte marks the last metadata block; it is
+						// masked off below, so a last-block VorbisComment is still read.
+						byte blockType = br.ReadByte();
+						// The block length is a 24-bit big-endian value, unlike the little-endian
+						// 32-bit lengths inside the comment block.
+						uint blockLength = FileUtils.ReadUInt24( fs );
 
-								uint numComments = br.ReadUInt32();
-								// Stops at end of stream as well as at the declared count, so an
-								// inflated count in a truncated file cannot loop past the data.
-								for ( int n=0; n < (long)numComments && fs.Position < fs.Length; n++ )
+						switch ( (BlockTypes)(blockType & 0x7F) )
+						{
+							case BlockTypes.VorbisComment:
 								{
-									// length in bytes of comment
-									uint commentLength = br.ReadUInt32();
+									uint vendorStringLength = br.ReadUInt32();
+									string vendorString = new String(br.ReadChars(BoundedLength( fs, vendorStringLength )));
 
-									// get the comment in question
-									string szComment = System.Text.Encoding.UTF8.GetString( br.ReadBytes( BoundedLength( fs, commentLength ) ) );
-									// Matching is by prefix only, so a field such as "TITLESORT="
-									// is taken as TITLE; branch order matters wherever one name
-									// starts with another.
-									if ( szComment.ToUpper().StartsWith("TITLE") )
+									uint numComments = br.ReadUInt32();
+									// Stops at end of stream as well as at the declared count, so an
+									// inflated count in a truncated file cannot loop past the data.
+									for ( int n=0; n < (long)numComments && fs.Position < fs.Length; n++ )
 									{
-										strTitle = szComment.Substring( szComment.IndexOf("=")+1 );
-									}
-									else if ( szComment.ToUpper().StartsWith("VERSION") )
-									{
-										strVersion = szComment.Substring( szComment.IndexOf("=")+1 );
-									}
-									else if ( szComment.ToUpper().StartsWith("ALBUM") )
-									{
-										strAlbum = szComment.Substring( szComment.IndexOf("=")+1 );
-									}
-									else if ( szComment.ToUpper().StartsWith("TRACKNUMBER") )
-									{
-										string strTrackNumbers = szComment.Substring( szComment.IndexOf("=")+1 );
+										// length in bytes of comment
+										uint commentLength = br.ReadUInt32();
 
-										// parse track numbers
-										iTrackNum = Convert.ToInt32( MyUtils.StringUtils.GetFirstInteger( strTrackNumbers ) );
-										if ( strTrackNumbers.IndexOf('/') >=0 )
+										// get the comment in question
+										string szComment = System.Text.Encoding.UTF8.GetString( br.ReadBytes( BoundedLength( fs, commentLength ) ) );
+										// Matching is by prefix only, so a field such as "TITLESORT="
+										// is taken as TITLE; branch order matters wherever one name
+										// starts with another.
+										if ( szComment.ToUpper().StartsWith("TITLE") )
 										{
-											iNumTracks = Convert.ToInt32(  MyUtils.StringUtils.GetFirstInteger( strTrackNumbers.Substring( strTrackNumbers.IndexOf('/')+1 ) ) );
+											strTitle = szComment.Substring( szComment.IndexOf("=")+1 );
+										}
+										else if ( szComment.ToUpper().StartsWith("VERSION") )
+										{
+											strVersion = szComment.Substring( szComment.IndexOf("=")+1 );
+										}
+										else if ( szComment.ToUpper().StartsWith("ALBUM") )
+										{
+											strAlbum = szComment.Substring( szComment.IndexOf("=")+1 );
+										}
+										else if ( szComment.ToUpper().StartsWith("TRACKNUMBER") )
+										{
+											string strTrackNumbers = szComment.Substring( szComment.IndexOf("=")+1 );
+
+											// parse track numbers
+											iTrackNum = Convert.ToInt32( MyUtils.StringUtils.GetFirstInteger( strTrackNumbers ) );
+											if ( strTrackNumbers.IndexOf('/') >=0 )
+											{
+												iNumTracks = Convert.ToInt32(  MyUtils.StringUtils.GetFirstInteger( strTrackNumbers.Substring( strTrackNumbers.IndexOf('/')+1 ) ) );
+											}
+										}
+										else if ( szComment.ToUpper().StartsWith("ARTIST") )
+										{
+											strArtist = szComment.Substring( szComment.IndexOf("=")+1 );
+										}
+										else if ( szComment.ToUpper().StartsWith("PERFORMER") )
+										{
+											strPerformer = szComment.Substring( szComment.IndexOf("=")+1 );
+										}
+										else if ( szComment.ToUpper().StartsWith("COPYRIGHT") )
+										{
+											strCopyright = szComment.Substring( szComment.IndexOf("=")+1 );
+										}
+										else if ( szComment.ToUpper().StartsWith("LICENSE") )
+										{
+											strLicense = szComment.Substring( szComment.IndexOf("=")+1 );
+										}
+										else if ( szComment.ToUpper().StartsWith("ORGANIZATION") )
+										{
+											strOrganisation = szComment.Substring( szComment.IndexOf("=")+1 );
+										}
+										else if ( szComment.ToUpper().StartsWith("DESCRIPTION") )
+										{
+											strDescription = szComment.Substring( szComment.IndexOf("=")+1 );
+										}
+										else if ( szComment.ToUpper().StartsWith("GENRE") )
+										{
+											strGenre = szComment.Substring( szComment.IndexOf("=")+1 );
+										}
+										else if ( szComment.ToUpper().StartsWith("DATE") )
+										{
+											// A non-numeric date such as "2004-05-01" makes
+											// Convert.ToInt32 throw, and that aborts the whole load.
+											iYear = Convert.ToInt32( szComment.Substring( szComment.IndexOf("=")+1 ) );
+										}
+										else if ( szComment.ToUpper().StartsWith("LOCATION") )
+										{
+											strLocation = szComment.Substring( szComment.IndexOf("=")+1 );
+										}
+										else if ( szComment.ToUpper().StartsWith("CONTACT") )
+										{
+											strContact = szComment.Substring( szComment.IndexOf("=")+1 );
+										}
+										else if ( szComment.ToUpper().StartsWith("ISRC") )
+										{
+											strISRC = szComment.Substring( szComment.IndexOf("=")+1 );
+										}
+										else if ( szComment.ToUpper().StartsWith("COMMENT") )
+										{
+											strComments = szComment.Substring( szComment.IndexOf("=")+1 );
 										}
 									}
-									else if ( szComment.ToUpper().StartsWith("ARTIST") )
-									{
-										strArtist = szComment.Substring( szComment.IndexOf("=")+1 );
-									}
-									else if ( szComment.ToUpper().StartsWith("PERFORMER") )
-									{
-										strPerformer = szComment.Substring( szComment.IndexOf("=")+1 );
-									}
-									else if ( szComment.ToUpper().StartsWith("COPYRIGHT") )
-									{
-										strCopyright = szComment.Substring( szComment.IndexOf("=")+1 );
-									}
-									else if ( szComment.ToUpper().StartsWith("LICENSE") )
-									{
-										strLicense = szComment.Substring( szComment.IndexOf("=")+1 );
-									}
-									else if ( szComment.ToUpper().StartsWith("ORGANIZATION") )
-									{
-										strOrganisation = szComment.Substring( szComment.IndexOf("=")+1 );
-									}
-									else if ( szComment.ToUpper().StartsWith("DESCRIPTION") )
-									{
-										strDescription = szComment.Substring( szComment.IndexOf("=")+1 );
-									}
-									else if ( szComment.ToUpper().StartsWith("GENRE") )
-									{
-										strGenre = szComment.Substring( szComment.IndexOf("=")+1 );
-									}
-									else if ( szComment.ToUpper().StartsWith("DATE") )
-									{
-										// A non-numeric date such as "2004-05-01" makes
-										// Convert.ToInt32 throw, and that aborts the whole load.
-										iYear = Convert.ToInt32( szComment.Substring( szComment.IndexOf("=")+1 ) );
-									}
-									else if ( szComment.ToUpper().StartsWith("LOCATION") )
-									{
-										strLocation = szComment.Substring( szComment.IndexOf("=")+1 );
-									}
-									else if ( szComment.ToUpper().StartsWith("CONTACT") )
-									{
-										strContact = szComment.Substring( szComment.IndexOf("=")+1 );
-									}
-									else if ( szComment.ToUpper().StartsWith("ISRC") )
-									{
-										strISRC = szComment.Substring( szComment.IndexOf("=")+1 );
-									}
-									else if ( szComment.ToUpper().StartsWith("COMMENT") )
-									{
-										strComments = szComment.Substring( szComment.IndexOf("=")+1 );
-									}
 								}
-							}
-							break;
-						default:
-							// unrecognised block, just skip
-							fs.Seek( blockLength, SeekOrigin.Current );
-							break;
+								break;
+							default:
+								// unrecognised block, just skip
+								fs.Seek( blockLength, SeekOrigin.Current );
+								break;
+						}
 					}
 				}
 			}
-
-			br.Close();
-			fs.Close();
+			finally
+			{
+				br.Close();
+				fs.Close();
+			}
 		}
 
 		/// <summary>

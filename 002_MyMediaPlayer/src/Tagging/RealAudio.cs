@@ -38,49 +38,54 @@ namespace Tagging
             fs = File.OpenRead(Filename);
             br = new BinaryReader(fs, Encoding.UTF7);
 
-            while (fs.Position < fs.Length)
+            try
             {
-                fccType = br.ReadUInt32();
-                dwSize = FileUtils.SwapUInt32(br.ReadUInt32());
-
-                switch (fccType)
+                while (fs.Position < fs.Length)
                 {
-                    // Is it a RealMedia header object?
-                    case 0x464D522E: // .RMF
-                        fs.Seek(dwSize - 8u, SeekOrigin.Current);
-                        break;
-                    case 0x544E4F43: // CONT
-                        wVersion = br.ReadUInt16();
-                        if (wVersion == 0)
-                        {
-                            // Read The Title String
-                            wLen = FileUtils.SwapUInt16(br.ReadUInt16());
-                            strTitle = new String(br.ReadChars(wLen));
+                    fccType = br.ReadUInt32();
+                    dwSize = FileUtils.SwapUInt32(br.ReadUInt32());
 
-                            // Read The Artist String
-                            wLen = FileUtils.SwapUInt16(br.ReadUInt16());
-                            strArtist = new String(br.ReadChars(wLen));
+                    switch (fccType)
+                    {
+                        // Is it a RealMedia header object?
+                        case 0x464D522E: // .RMF
+                            fs.Seek(dwSize - 8u, SeekOrigin.Current);
+                            break;
+                        case 0x544E4F43: // CONT
+                            wVersion = br.ReadUInt16();
+                            if (wVersion == 0)
+                            {
+                                // Read The Title String
+                                wLen = FileUtils.SwapUInt16(br.ReadUInt16());
+                                strTitle = new String(br.ReadChars(wLen));
 
-                            // Read The Copyright String
-                            wLen = FileUtils.SwapUInt16(br.ReadUInt16());
-                            strCopyright = new String(br.ReadChars(wLen));
+                                // Read The Artist String
+                                wLen = FileUtils.SwapUInt16(br.ReadUInt16());
+                                strArtist = new String(br.ReadChars(wLen));
 
-                            // Read The Comments String
-                            wLen = FileUtils.SwapUInt16(br.ReadUInt16());
-                            strComments = new String(br.ReadChars(wLen));
-                        }
-                        break;
-                    default:
-                        fs.Seek(dwSize - 8u, SeekOrigin.Current);
-                        break;
+                                // Read The Copyright String
+                                wLen = FileUtils.SwapUInt16(br.ReadUInt16());
+                                strCopyright = new String(br.ReadChars(wLen));
+
+                                // Read The Comments String
+                                wLen = FileUtils.SwapUInt16(br.ReadUInt16());
+                                strComments = new String(br.ReadChars(wLen));
+                            }
+                            break;
+                        default:
+                            fs.Seek(dwSize - 8u, SeekOrigin.Current);
+                            break;
 
 
+                    }
                 }
             }
-
-            // Close The Stream
-            br.Close();
-            fs.Close();
+            finally
+            {
+                // Close The Stream
+                br.Close();
+                fs.Close();
+            }
 
             // Exit
             return;

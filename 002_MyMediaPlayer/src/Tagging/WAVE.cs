@@ -51,81 +51,87 @@ namespace Tagging
             fs = File.OpenRead(Filename);
             br = new BinaryReader(fs, Encoding.UTF7);
 
-            //Chunk ID (RIFF) 4 bytes
-            chID = new string(br.ReadChars(4));
-
-            //Chunk datasize i.e. filesize in bytes - 8 - 4 bytes
-            kSize = br.ReadUInt32();
-
-            //File type (WAVE) 4 bytes
-            bType = new string(br.ReadChars(4));
-
-            //Only read the chunks of a valid wave file
-            if (chID == "RIFF" && bType == "WAVE")
+            try
             {
-                while (fs.Position < fs.Length)
+                //Chunk ID (RIFF) 4 bytes
+                chID = new string(br.ReadChars(4));
+
+                //Chunk datasize i.e. filesize in bytes - 8 - 4 bytes
+                kSize = br.ReadUInt32();
+
+                //File type (WAVE) 4 bytes
+                bType = new string(br.ReadChars(4));
+
+                //Only read the chunks of a valid wave file
+                if (chID == "RIFF" && bType == "WAVE")
                 {
-                    fccListType = new string(br.ReadChars(4)).ToLower();
-                    subChunkSize = br.ReadUInt32();
-
-
-                    switch (fccListType)
+                    while (fs.Position < fs.Length)
                     {
-                        case "list":
-                            {
-                                strTest = new string(br.ReadChars(4)).ToUpper();
-                                if (strTest != "INFO")
-                                    break;
+                        fccListType = new string(br.ReadChars(4)).ToLower();
+                        subChunkSize = br.ReadUInt32();
 
-                                dwBytes = 0;
-                                while (dwBytes < subChunkSize)
+
+                        switch (fccListType)
+                        {
+                            case "list":
                                 {
-                                    strTest = new string(br.ReadChars(4));
-                                    UInt32 len = br.ReadUInt32();
-                                    switch (strTest)
+                                    strTest = new string(br.ReadChars(4)).ToUpper();
+                                    if (strTest != "INFO")
+                                        break;
+
+                                    dwBytes = 0;
+                                    while (dwBytes < subChunkSize)
                                     {
-                                        case "INAM":
-                                            strTitle = FileUtils.ReadTerminatedString(br);
-                                            break;
-                                        case "IGNR":
-                                            strGenre = FileUtils.ReadTerminatedString(br);
-                                            break;
-                                        case "ICRD":
-                                            dtRecordedDate = DateTime.ParseExact(FileUtils.ReadTerminatedString(br), "yyyy-MM-dd", null);
-                                            break;
-                                        case "ICMT":
-                                            strComments = FileUtils.ReadTerminatedString(br);
-                                            break;
-                                        case "IART":
-                                            strArtist = FileUtils.ReadTerminatedString(br);
-                                            break;
-                                        case "ICOP":
-                                            strCopyright = FileUtils.ReadTerminatedString(br);
-                                            break;
-                                        default:
-                                            fs.Seek(len, SeekOrigin.Current);
-                                            break;
+                                        strTest = new string(br.ReadChars(4));
+                                        UInt32 len = br.ReadUInt32();
+                                        switch (strTest)
+                                        {
+                                            case "INAM":
+                                                strTitle = FileUtils.ReadTerminatedString(br);
+                                                break;
+                                            case "IGNR":
+                                                strGenre = FileUtils.ReadTerminatedString(br);
+                                                break;
+                                            case "ICRD":
+                                                dtRecordedDate = DateTime.ParseExact(FileUtils.ReadTerminatedString(br), "yyyy-MM-dd", null);
+                                                break;
+                                            case "ICMT":
+                                                strComments = FileUtils.ReadTerminatedString(br);
+                                                break;
+                                            case "IART":
+                                                strArtist = FileUtils.ReadTerminatedString(br);
+                                                break;
+                                            case "ICOP":
+                                                strCopyright = FileUtils.ReadTerminatedString(br);
+                                                break;
+                                            default:
+                                                fs.Seek(len, SeekOrigin.Current);
+                                                break;
+                                        }
+                                        if (len % 2 != 0)
+                                        {
+                                            // Need 8 to be even so add a byte
+                                            fs.Seek(1, SeekOrigin.Current);
+                                            len++;
+                                        }
+                                        dwBytes += len + 8;
                                     }
-                                    if (len % 2 != 0)
-                                    {
-                                        // Need 8 to be even so add a byte
-                                        fs.Seek(1, SeekOrigin.Current);
-                                        len++;
-                                    }
-                                    dwBytes += len + 8;
+                                    break;
                                 }
+
+                            default:
+                                fs.Seek(subChunkSize, SeekOrigin.Current);
+
                                 break;
-                            }
-
-                        default:
-                            fs.Seek(subChunkSize, SeekOrigin.Current);
-
-                            break;
+                        }
                     }
                 }
             }
-            br.Close();
-            fs.Close();
+            finally
+            {
+                br.Close();
+                fs.Close();
+            }
 
             return;
         }

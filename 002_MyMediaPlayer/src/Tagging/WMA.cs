@@ -179,223 +179,228 @@ namespace Tagging
             fs = File.OpenRead(Filename);
             br = new BinaryReader(fs, Encoding.UTF7);
 
-            // Read The Header Object
-            br.Read(arrGUID, 0, 16);
-            qwObjSize = br.ReadInt64();
-            if (IsGUIDSame(arrGUID, kHeaderGUID))
+            try
             {
-                Int64 qwObjStart = qwObjSize;
-
-                // Read Tag
-                dwObjCount = br.ReadUInt32();
-                bReserved1 = br.ReadByte();
-                bReserved2 = br.ReadByte();
-
-                // Loop The Objects
-                for (UInt32 i = 0; i < dwObjCount; i++)
+                // Read The Header Object
+                br.Read(arrGUID, 0, 16);
+                qwObjSize = br.ReadInt64();
+                if (IsGUIDSame(arrGUID, kHeaderGUID))
                 {
-                    // Read The GUID
-                    br.Read(arrGUID, 0, 16);
-                    qwObjSize = br.ReadInt64();
+                    Int64 qwObjStart = qwObjSize;
 
-                    // Is This The Tag?
-                    if (IsGUIDSame(arrGUID, kContentDescriptionGUID))
+                    // Read Tag
+                    dwObjCount = br.ReadUInt32();
+                    bReserved1 = br.ReadByte();
+                    bReserved2 = br.ReadByte();
+
+                    // Loop The Objects
+                    for (UInt32 i = 0; i < dwObjCount; i++)
                     {
-                        // Read Length Of Info
-                        wTitleLength = br.ReadUInt16();
-                        wArtistLength = br.ReadUInt16();
-                        wCopyrightLength = br.ReadUInt16();
-                        wDescLength = br.ReadUInt16();
-                        wRatingLength = br.ReadUInt16();
+                        // Read The GUID
+                        br.Read(arrGUID, 0, 16);
+                        qwObjSize = br.ReadInt64();
 
-                        // Read The Strings
-                        strTitle = Encoding.Unicode.GetString(br.ReadBytes(wTitleLength));
-                        strTitle = strTitle.Replace("\0", String.Empty);
-                        strArtist = Encoding.Unicode.GetString(br.ReadBytes(wArtistLength));
-                        strArtist = strArtist.Replace("\0", String.Empty);
-                        strCopyright = Encoding.Unicode.GetString(br.ReadBytes(wCopyrightLength));
-                        strCopyright = strCopyright.Replace("\0", String.Empty);
-                        strComments = Encoding.Unicode.GetString(br.ReadBytes(wDescLength));
-                        strComments = strComments.Replace("\0", String.Empty);
-                        strRating = Encoding.Unicode.GetString(br.ReadBytes(wRatingLength));
-                        strRating = strRating.Replace("\0", String.Empty);
-                    }
-                    else if (IsGUIDSame(arrGUID, kExtendedContentDescriptionGUID))
-                    {
-                        // Read The Number Of Records
-                        wNumDesRec = br.ReadUInt16();
-
-                        // Loop Through And Read
-                        for (int j = 0; j < wNumDesRec; j++)
+                        // Is This The Tag?
+                        if (IsGUIDSame(arrGUID, kContentDescriptionGUID))
                         {
-                            // Read The Descriptor Name
-                            wNameLength = br.ReadUInt16();
-                            strName = Encoding.Unicode.GetString(br.ReadBytes(wNameLength));
-                            strName = strName.Replace("\0", String.Empty);
+                            // Read Length Of Info
+                            wTitleLength = br.ReadUInt16();
+                            wArtistLength = br.ReadUInt16();
+                            wCopyrightLength = br.ReadUInt16();
+                            wDescLength = br.ReadUInt16();
+                            wRatingLength = br.ReadUInt16();
 
-                            // Get The Type Of Value
-                            wValueType = br.ReadUInt16();
-                            wValueLength = br.ReadUInt16();
-
-                            // Is This The Album Artist?
-                            if (strName == "WM/AlbumArtist" && wValueType == (UInt16)DescriptorValueDataTypes.Unicode)
-                            {
-                                strAlbumArtist = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
-                                strAlbumArtist = strAlbumArtist.Replace("\0", String.Empty);
-                            }
-                            else if (strName == "WM/AlbumTitle" && wValueType == (UInt16)DescriptorValueDataTypes.Unicode)
-                            {
-                                // Read The String And Set The Album
-                                strAlbum = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
-                                strAlbum = strAlbum.Replace("\0", String.Empty);
-                            }
-                           
-                            // Is This The Year?
-                            else if ((strName == "WM/Year") && (wValueType == (UInt16)DescriptorValueDataTypes.Unicode))
-                            {
-                                // Read The String And Set The Year
-                                sVal = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
-                                sVal = sVal.Replace("\0", String.Empty);
-                                iYear = Convert.ToInt32(sVal);
-                            }
-                            else if (strName == "WM/PartOfSet" && wValueType == (UInt16)DescriptorValueDataTypes.Unicode)
-                            {
-                                sVal = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
-                                sVal = sVal.Replace("\0", String.Empty);
-                                iDiscNum = Convert.ToInt32(MyUtils.StringUtils.GetFirstInteger(sVal));
-                                if (sVal.IndexOf("/") >= 0)
-                                    iNumDiscs = Convert.ToInt32(MyUtils.StringUtils.GetFirstInteger(sVal.Substring(sVal.IndexOf("/") + 1)));
-                            }
-                            else if (strName == "WM/TrackNumber" && wValueType == (UInt16)DescriptorValueDataTypes.Unicode)
-                            {
-                                sVal = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
-                                sVal = sVal.Replace("\0", String.Empty);
-                                iTrackNum = Convert.ToInt32(MyUtils.StringUtils.GetFirstInteger(sVal));
-                                if (sVal.IndexOf("/") >= 0)
-                                    iNumTracks = Convert.ToInt32(MyUtils.StringUtils.GetFirstInteger(sVal.Substring(sVal.IndexOf("/") + 1)));
-                            }
-                            // Is This The Genre?
-                            else if ((strName == "WM/Genre") && (wValueType == (UInt16)DescriptorValueDataTypes.Unicode))
-                            {
-                                // Read The String And Set The Genre
-                                strGenre = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
-                                strGenre = strGenre.Replace("\0", String.Empty);
-                            }
-                            // Is This The Comments?
-                            else if ((strName == "WM/Comments") && (wValueType == (UInt16)DescriptorValueDataTypes.Unicode))
-                            {
-                                // Read The String And Set The Comments
-                                strComments = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
-                                strComments = strComments.Replace("\0", String.Empty);
-                            }
-                            else if (strName == "WM/Composer" && wValueType == (UInt16)DescriptorValueDataTypes.Unicode)
-                            {
-                                strComposer = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
-                                strComposer = strComposer.Replace("\0", String.Empty);
-                            }
-                            else if (strName == "WM/OriginalArtist" && wValueType == (UInt16)DescriptorValueDataTypes.Unicode)
-                            {
-                                strOriginalArtist = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
-                                strOriginalArtist = strOriginalArtist.Replace("\0", String.Empty);
-                            }
-                            else if (strName == "WM/UserWebURL" && wValueType == (UInt16)DescriptorValueDataTypes.Unicode)
-                            {
-                                strUserWebPage = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
-                                strUserWebPage = strUserWebPage.Replace("\0", String.Empty);
-                            }
-                            else if (strName == "WM/EncodedBy" && wValueType == (UInt16)DescriptorValueDataTypes.Unicode)
-                            {
-                                strEncodedBy = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
-                                strEncodedBy = strEncodedBy.Replace("\0", String.Empty);
-                            }
-                            else if (strName == "WM/Lyrics" && wValueType == (UInt16)DescriptorValueDataTypes.Unicode)
-                            {
-                                strLyrics = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
-                                strLyrics = strLyrics.Replace("\0", String.Empty);
-                            }
-                            else if (strName == "WM/ContentGroupDescription" && wValueType == (UInt16)DescriptorValueDataTypes.Unicode)
-                            {
-                                strGroupDescription = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
-                                strGroupDescription = strGroupDescription.Replace("\0", String.Empty);
-                            }
-                            else if (strName == "WM/BeatsPerMinute" && wValueType == (UInt16)DescriptorValueDataTypes.Unicode)
-                            {
-                                sVal = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
-                                sVal = sVal.Replace("\0", String.Empty);
-                                iBPM = Convert.ToInt32(sVal);
-                            }
-                            else if (strName == "WM/Publisher" && wValueType == (UInt16)DescriptorValueDataTypes.Unicode)
-                            {
-                                strPublisher = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
-                                strPublisher = strPublisher.Replace("\0", String.Empty);
-                            }
-                            // Is This The Cover Art?
-                            else if ((strName == "WM/Picture") && (wValueType == (UInt16)DescriptorValueDataTypes.Bytes))
-                            {
-                                // Read The Image Type
-                                bPict = br.ReadByte();
-
-                                // Read The Length
-                                iImgSize = br.ReadInt32();
-
-                                // Create The UTF-16LE Image Reader
-                                brImage = new BinaryReader(fs, Encoding.Unicode);
-
-                                // Read The Strings
-                                strName = MyUtils.StringUtils.ReadTerminatedString(brImage);
-                                sVal = MyUtils.StringUtils.ReadTerminatedString(brImage);
-
-                                // Read The Image
-                                if (iImgSize < 0 || iImgSize > fs.Length - fs.Position)
-                                    throw new InvalidDataException("Invalid picture size in WMA file.");
-                                arrValue = new byte[iImgSize];
-                                br.Read(arrValue, 0, iImgSize);
-
-                                // Write The Cover Art File
-                                string name = MyUtils.StringUtils.MakeDir(Path.GetTempPath()) + "cover.jpg";
-
-                                    if (this.Album != String.Empty && this.Album != null)
-                                        name = MyUtils.StringUtils.MakeDir(Path.GetTempPath()) +string.Format("{0}.jpg", MyUtils.StringUtils.ValidateFilename(this.Album));
-                                    FileStream fscover = null;
-                                    BinaryWriter bwcover = null;
-                                    try
-                                    {
-                                        fscover = File.OpenWrite(name);
-                                        bwcover = new BinaryWriter(fscover);
-                                        bwcover.Write(arrValue);
-                                    }
-                                    catch
-                                    {
-                                    }
-                                    finally
-                                    {
-                                        if (bwcover != null)
-                                            bwcover.Close();
-                                        if (fscover != null)
-                                            fscover.Close();
-                                    }
-
-                                imgCover = Image.FromFile(name); 
-                            }
-                            else
-                            {
-                                // Skip The Bytes
-                                arrValue = br.ReadBytes(wValueLength);
-                            }
-
+                            // Read The Strings
+                            strTitle = Encoding.Unicode.GetString(br.ReadBytes(wTitleLength));
+                            strTitle = strTitle.Replace("\0", String.Empty);
+                            strArtist = Encoding.Unicode.GetString(br.ReadBytes(wArtistLength));
+                            strArtist = strArtist.Replace("\0", String.Empty);
+                            strCopyright = Encoding.Unicode.GetString(br.ReadBytes(wCopyrightLength));
+                            strCopyright = strCopyright.Replace("\0", String.Empty);
+                            strComments = Encoding.Unicode.GetString(br.ReadBytes(wDescLength));
+                            strComments = strComments.Replace("\0", String.Empty);
+                            strRating = Encoding.Unicode.GetString(br.ReadBytes(wRatingLength));
+                            strRating = strRating.Replace("\0", String.Empty);
                         }
-                    }
-                    else
-                    {
-                        // Skip The Object
-                        fs.Seek(qwObjSize - 24, SeekOrigin.Current);
+                        else if (IsGUIDSame(arrGUID, kExtendedContentDescriptionGUID))
+                        {
+                            // Read The Number Of Records
+                            wNumDesRec = br.ReadUInt16();
+
+                            // Loop Through And Read
+                            for (int j = 0; j < wNumDesRec; j++)
+                            {
+                                // Read The Descriptor Name
+                                wNameLength = br.ReadUInt16();
+                                strName = Encoding.Unicode.GetString(br.ReadBytes(wNameLength));
+                                strName = strName.Replace("\0", String.Empty);
+
+                                // Get The Type Of Value
+                                wValueType = br.ReadUInt16();
+                                wValueLength = br.ReadUInt16();
+
+                                // Is This The Album Artist?
+                                if (strName == "WM/AlbumArtist" && wValueType == (UInt16)DescriptorValueDataTypes.Unicode)
+                                {
+                                    strAlbumArtist = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
+                                    strAlbumArtist = strAlbumArtist.Replace("\0", String.Empty);
+                                }
+                                else if (strName == "WM/AlbumTitle" && wValueType == (UInt16)DescriptorValueDataTypes.Unicode)
+                                {
+                                    // Read The String And Set The Album
+                                    strAlbum = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
+                                    strAlbum = strAlbum.Replace("\0", String.Empty);
+                                }
+                           
+                                // Is This The Year?
+                                else if ((strName == "WM/Year") && (wValueType == (UInt16)DescriptorValueDataTypes.Unicode))
+                                {
+                                    // Read The String And Set The Year
+                                    sVal = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
+                                    sVal = sVal.Replace("\0", String.Empty);
+                                    iYear = Convert.ToInt32(sVal);
+                                }
+                                else if (strName == "WM/PartOfSet" && wValueType == (UInt16)DescriptorValueDataTypes.Unicode)
+                                {
+                                    sVal = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
+                                    sVal = sVal.Replace("\0", String.Empty);
+                                    iDiscNum = Convert.ToInt32(MyUtils.StringUtils.GetFirstInteger(sVal));
+                                    if (sVal.IndexOf("/") >= 0)
+                                        iNumDiscs = Convert.ToInt32(MyUtils.StringUtils.GetFirstInteger(sVal.Substring(sVal.IndexOf("/") + 1)));
+                                }
+                                else if (strName == "WM/TrackNumber" && wValueType == (UInt16)DescriptorValueDataTypes.Unicode)
+                                {
+                                    sVal = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
+                                    sVal = sVal.Replace("\0", String.Empty);
+                                    iTrackNum = Convert.ToInt32(MyUtils.StringUtils.GetFirstInteger(sVal));
+                                    if (sVal.IndexOf("/") >= 0)
+                                        iNumTracks = Convert.ToInt32(MyUtils.StringUtils.GetFirstInteger(sVal.Substring(sVal.IndexOf("/") + 1)));
+                                }
+                                // Is This The Genre?
+                                else if ((strName == "WM/Genre") && (wValueType == (UInt16)DescriptorValueDataTypes.Unicode))
+                                {
+                                    // Read The String And Set The Genre
+                                    strGenre = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
+                                    strGenre = strGenre.Replace("\0", String.Empty);
+                                }
+                                // Is This The Comments?
+                                else if ((strName == "WM/Comments") && (wValueType == (UInt16)DescriptorValueDataTypes.Unicode))
+                                {
+                                    // Read The String And Set The Comments
+                                    strComments = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
+                                    strComments = strComments.Replace("\0", String.Empty);
+                                }
+                                else if (strName == "WM/Composer" && wValueType == (UInt16)DescriptorValueDataTypes.Unicode)
+                                {
+                                    strComposer = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
+                                    strComposer = strComposer.Replace("\0", String.Empty);
+                                }
+                                else if (strName == "WM/OriginalArtist" && wValueType == (UInt16)DescriptorValueDataTypes.Unicode)
+                                {
+                                    strOriginalArtist = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
+                                    strOriginalArtist = strOriginalArtist.Replace("\0", String.Empty);
+                                }
+                                else if (strName == "WM/UserWebURL" && wValueType == (UInt16)DescriptorValueDataTypes.Unicode)
+                                {
+                                    strUserWebPage = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
+                                    strUserWebPage = strUserWebPage.Replace("\0", String.Empty);
+                                }
+                                else if (strName == "WM/EncodedBy" && wValueType == (UInt16)DescriptorValueDataTypes.Unicode)
+                                {
+                                    strEncodedBy = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
+                                    strEncodedBy = strEncodedBy.Replace("\0", String.Empty);
+                                }
+                                else if (strName == "WM/Lyrics" && wValueType == (UInt16)DescriptorValueDataTypes.Unicode)
+                                {
+                                    strLyrics = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
+                                    strLyrics = strLyrics.Replace("\0", String.Empty);
+                                }
+                                else if (strName == "WM/ContentGroupDescription" && wValueType == (UInt16)DescriptorValueDataTypes.Unicode)
+                                {
+                                    strGroupDescription = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
+                                    strGroupDescription = strGroupDescription.Replace("\0", String.Empty);
+                                }
+                                else if (strName == "WM/BeatsPerMinute" && wValueType == (UInt16)DescriptorValueDataTypes.Unicode)
+                                {
+                                    sVal = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
+                                    sVal = sVal.Replace("\0", String.Empty);
+                                    iBPM = Convert.ToInt32(sVal);
+                                }
+                                else if (strName == "WM/Publisher" && wValueType == (UInt16)DescriptorValueDataTypes.Unicode)
+                                {
+                                    strPublisher = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
+                                    strPublisher = strPublisher.Replace("\0", String.Empty);
+                                }
+                                // Is This The Cover Art?
+                                else if ((strName == "WM/Picture") && (wValueType == (UInt16)DescriptorValueDataTypes.Bytes))
+                                {
+                                    // Read The Image Type
+                                    bPict = br.ReadByte();
+
+                                    // Read The Length
+                                    iImgSize = br.ReadInt32();
+
+                                    // Create The UTF-16LE Image Reader
+                                    brImage = new BinaryReader(fs, Encoding.Unicode);
+
+                                    // Read The Strings
+                                    strName = MyUtils.StringUtils.ReadTerminatedString(brImage);
+                                    sVal = MyUtils.StringUtils.ReadTerminatedString(brImage);
+
+                                    // Read The Image
+                                    if (iImgSize < 0 || iImgSize > fs.Length - fs.Position)
+                                        throw new InvalidDataException("Invalid picture size in WMA file.");
+                                    arrValue = new byte[iImgSize];
+                                    br.Read(arrValue, 0, iImgSize);
+
+                                    // Write The Cover Art File
+                                    string name = MyUtils.StringUtils.MakeDir(Path.GetTempPath()) + "cover.jpg";
+
+                                        if (this.Album != String.Empty && this.Album != null)
+                                            name = MyUtils.StringUtils.MakeDir(Path.GetTempPath()) +string.Format("{0}.jpg", MyUtils.StringUtils.ValidateFilename(this.Album));
+                                        FileStream fscover = null;
+                                        BinaryWriter bwcover = null;
+                                        try
+                                        {
+                                            fscover = File.OpenWrite(name);
+                                            bwcover = new BinaryWriter(fscover);
+                                            bwcover.Write(arrValue);
+                                        }
+                                        catch
+                                        {
+                                        }
+                                        finally
+                                        {
+                                            if (bwcover != null)
+                                                bwcover.Close();
+                                            if (fscover != null)
+                                                fscover.Close();
+                                        }
+
+                                    imgCover = Image.FromFile(name); 
+                                }
+                                else
+                                {
+                                    // Skip The Bytes
+                                    arrValue = br.ReadBytes(wValueLength);
+                                }
+
+                            }
+                        }
+                        else
+                        {
+                            // Skip The Object
+                            fs.Seek(qwObjSize - 24, SeekOrigin.Current);
+                        }
                     }
                 }
             }
-
-            // Close The Stream
-            br.Close();
-            fs.Close();
+            finally
+            {
+                // Close The Stream
+                br.Close();
+                fs.Close();
+            }
 
             // Exit
             return;
