@@ -82,7 +82,7 @@ namespace MyMediaPlayer.Net.Tests
         // MP4 atom, RIFF (little-endian size) and AIFF (big-endian size) chunks
         private static byte[] Atom(string strId, params byte[][] body) { byte[] b = Cat(body); return Cat(BE(b.Length + 8), Text(strId), b); }
         private static byte[] Riff(string strId, string s) { return Cat(Text(strId), LE(s.Length), Text(s), new byte[s.Length % 2]); }
-        private static byte[] Aiff(string strId, string s) { return Cat(Text(strId), BE(s.Length), Text(s)); }
+        private static byte[] Aiff(string strId, string s) { return Cat(Text(strId), BE(s.Length), Text(s), new byte[s.Length % 2]); }
         private static byte[] MP4Item(string strId, byte[] data) { return Atom(strId, Atom("data", BE(1), BE(0), data)); }
         private static byte[] ID3Frame(string strId, string s) { return Cat(Text(strId), BE(s.Length + 1), new byte[3], Text(s)); }
         private static byte[] Vorbis(string s) { return Cat(LE(s.Length), Text(s)); }
@@ -106,15 +106,15 @@ namespace MyMediaPlayer.Net.Tests
                     byte[] comments = Cat(Vorbis("test"), LE(4), Vorbis("TITLE=T1"), Vorbis("ARTIST=A1"), Vorbis("ALBUM=Al1"), Vorbis("TRACKNUMBER=3/9"));
                     return Cat(Text("fLaC"), new byte[] { 0 }, BE(34, 3), new byte[34], new byte[] { 0x84 }, BE(comments.Length, 3), comments); // the comments are the last block
                 case ".wav":
-                    byte[] info = Cat(Text("INFO"), Riff("INAM", "T1\0"), Riff("IART", "A1\0"));
-                    byte[] chunks = Cat(Text("WAVE"), Text("fmt "), LE(16), new byte[] { 1, 0, 1, 0, 0x40, 0x1F, 0, 0, 0x80, 0x3E, 0, 0, 2, 0, 16, 0 },
-                        Text("LIST"), LE(info.Length), info, Text("data"), LE(4), new byte[4]);
+                    byte[] info = Cat(Text("INFO"), Riff("INAM", "T1\0"), Riff("IART", "A1\0"), Riff("ICMT", "Rock + Roll\0"), Riff("ICRD", "2001\0"));
+                    byte[] chunks = Cat(Text("WAVE"), Text("fmt "), LE(16), new byte[] { 1, 0, 1, 0, 0x40, 0x1F, 0, 0, 0x40, 0x1F, 0, 0, 1, 0, 8, 0 },
+                        Riff("data", "\x80\x80\x80"), Text("LIST"), LE(info.Length), info); // an odd count of 8-bit samples, then the tag as the last chunk
                     return Cat(Text("RIFF"), LE(chunks.Length), chunks);
                 case ".aiff":
-                    byte[] form = Cat(Text("AIFF"), Aiff("NAME", "T1"), Aiff("AUTH", "A1"), Aiff("COMM", new string('\0', 18)), Aiff("SSND", new string('\0', 8)));
+                    byte[] form = Cat(Text("AIFF"), Aiff("ANNO", "Rock + Roll"), Aiff("NAME", "T1"), Aiff("AUTH", "A1"), Aiff("COMM", new string('\0', 18)), Aiff("SSND", new string('\0', 8)));
                     return Cat(Text("FORM"), BE(form.Length), form);
                 case ".ra":
-                    return Cat(Text(".RMF"), BE(18), new byte[10], Text("CONT"), BE(22), new byte[2], BE(2, 2), Text("T1"), BE(2, 2), Text("A1"), new byte[4]);
+                    return Cat(Text(".RMF"), BE(18), new byte[10], Text("CONT"), BE(33), new byte[2], BE(2, 2), Text("T1"), BE(2, 2), Text("A1"), BE(0, 2), BE(11, 2), Text("Rock + Roll"));
                 case ".wma":
                     byte[] desc = Cat(new Guid("75B22633-668E-11CF-A6D9-00AA0062CE6C").ToByteArray(), BitConverter.GetBytes(24L + 10 + 12),
                         BitConverter.GetBytes((short)6), BitConverter.GetBytes((short)6), new byte[6], UTF16("T1"), UTF16("A1"));
@@ -181,6 +181,15 @@ namespace MyMediaPlayer.Net.Tests
             // a file cut short can be written again once its load has failed
             Assert.Null(TaggingUtils.LoadTag(WriteFile("cut.wma", MakeTaggedFile(".wma").Take(60).ToArray())));
             WriteFile("cut.wma", new byte[0]);
+        }
+
+        [Fact]
+        public void LoadTag_ReadsYearsOfDatesAndEightBitTexts()
+        {
+            // a date, or the year alone, gives the year; a plus sign in 8-bit text stays one byte
+            Assert.Equal(2001, ((WAVE)TaggingUtils.LoadTag(WriteFile("song.wav", MakeTaggedFile(".wav")))).RecordedDate.Year);
+            foreach (string strExt in new[] { ".wav", ".aiff", ".ra" })
+                Assert.Equal("Rock + Roll", TaggingUtils.LoadTag(WriteFile("song" + strExt, MakeTaggedFile(strExt))).Comments);
         }
 
         #endregion

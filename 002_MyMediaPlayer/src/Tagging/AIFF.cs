@@ -24,7 +24,7 @@ namespace Tagging
 			FileStream fs = File.OpenRead( Filename );
 			// Chunk IDs are read through this reader as characters, and IDs such as "(c) " only
 			// match when every byte maps to one character.
-			BinaryReader br = new BinaryReader( fs, System.Text.Encoding.UTF7 );
+			BinaryReader br = new BinaryReader( fs, System.Text.Encoding.GetEncoding( "iso-8859-1" ) );
 
 			try
 			{
@@ -69,6 +69,9 @@ namespace Tagging
 								fs.Seek( sizeOfChunk, SeekOrigin.Current );
 								break;
 						}
+						// chunks of odd size are followed by a pad byte
+						if ( sizeOfChunk % 2 != 0 )
+							fs.Seek( 1, SeekOrigin.Current );
 					}
 				}
 			}

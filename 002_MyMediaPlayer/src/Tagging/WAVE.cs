@@ -49,7 +49,7 @@ namespace Tagging
 
 
             fs = File.OpenRead(Filename);
-            br = new BinaryReader(fs, Encoding.UTF7);
+            br = new BinaryReader(fs, Encoding.GetEncoding("iso-8859-1"));
 
             try
             {
@@ -79,7 +79,7 @@ namespace Tagging
                                     if (strTest != "INFO")
                                         break;
 
-                                    dwBytes = 0;
+                                    dwBytes = 4;
                                     while (dwBytes < subChunkSize)
                                     {
                                         strTest = new string(br.ReadChars(4));
@@ -93,7 +93,7 @@ namespace Tagging
                                                 strGenre = FileUtils.ReadTerminatedString(br);
                                                 break;
                                             case "ICRD":
-                                                dtRecordedDate = DateTime.ParseExact(FileUtils.ReadTerminatedString(br), "yyyy-MM-dd", null);
+                                                DateTime.TryParseExact(FileUtils.ReadTerminatedString(br), new string[] { "yyyy-MM-dd", "yyyy" }, null, System.Globalization.DateTimeStyles.None, out dtRecordedDate);
                                                 break;
                                             case "ICMT":
                                                 strComments = FileUtils.ReadTerminatedString(br);
@@ -120,7 +120,7 @@ namespace Tagging
                                 }
 
                             default:
-                                fs.Seek(subChunkSize, SeekOrigin.Current);
+                                fs.Seek(subChunkSize + subChunkSize % 2, SeekOrigin.Current);
 
                                 break;
                         }
