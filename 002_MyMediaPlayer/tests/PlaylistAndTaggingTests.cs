@@ -103,7 +103,7 @@ namespace MyMediaPlayer.Net.Tests
                     byte[] meta = Atom("meta", BE(0), Atom("hdlr", BE(0), BE(0), Text("mdirappl"), new byte[9]), ilst, Atom("free", new byte[8]));
                     return Cat(Atom("ftyp", Text("M4A "), BE(0), Text("M4A mp42")), Atom("mdat", new byte[16]), Atom("moov", Atom("mvhd", new byte[100]), Atom("udta", meta)));
                 case ".flac":
-                    byte[] comments = Cat(Vorbis("test"), LE(4), Vorbis("TITLE=T1"), Vorbis("ARTIST=A1"), Vorbis("ALBUM=Al1"), Vorbis("TRACKNUMBER=3/9"));
+                    byte[] comments = Cat(Vorbis("test"), LE(6), Vorbis("TITLE=T1"), Vorbis("ARTIST=A1"), Vorbis("ALBUM=Al1"), Vorbis("ALBUMARTIST=AA1"), Vorbis("TRACKNUMBER=3/9"), Vorbis("DATE=2001-05-03"));
                     return Cat(Text("fLaC"), new byte[] { 0 }, BE(34, 3), new byte[34], new byte[] { 0x84 }, BE(comments.Length, 3), comments); // the comments are the last block
                 case ".wav":
                     byte[] info = Cat(Text("INFO"), Riff("INAM", "T1\0"), Riff("IART", "A1\0"), Riff("ICMT", "Rock + Roll\0"), Riff("ICRD", "2001\0"));
@@ -190,6 +190,7 @@ namespace MyMediaPlayer.Net.Tests
             Assert.Equal(2001, ((WAVE)TaggingUtils.LoadTag(WriteFile("song.wav", MakeTaggedFile(".wav")))).RecordedDate.Year);
             foreach (string strExt in new[] { ".wav", ".aiff", ".ra" })
                 Assert.Equal("Rock + Roll", TaggingUtils.LoadTag(WriteFile("song" + strExt, MakeTaggedFile(strExt))).Comments);
+            Assert.Equal(2001, TaggingUtils.LoadTag(WriteFile("song.flac", MakeTaggedFile(".flac"))).Year);
         }
 
         #endregion

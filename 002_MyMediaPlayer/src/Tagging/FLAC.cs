@@ -125,7 +125,7 @@ namespace Tagging
 							case BlockTypes.VorbisComment:
 								{
 									uint vendorStringLength = br.ReadUInt32();
-									string vendorString = new String(br.ReadChars(BoundedLength( fs, vendorStringLength )));
+									string vendorString = System.Text.Encoding.UTF8.GetString( br.ReadBytes( BoundedLength( fs, vendorStringLength ) ) );
 
 									uint numComments = br.ReadUInt32();
 									// Stops at end of stream as well as at the declared count, so an
@@ -137,22 +137,21 @@ namespace Tagging
 
 										// get the comment in question
 										string szComment = System.Text.Encoding.UTF8.GetString( br.ReadBytes( BoundedLength( fs, commentLength ) ) );
-										// Matching is by prefix only, so a field such as "TITLESORT="
-										// is taken as TITLE; branch order matters wherever one name
-										// starts with another.
-										if ( szComment.ToUpper().StartsWith("TITLE") )
+										// Matching takes the whole field name up to "=", so a field
+										// such as "ALBUMARTIST=" is not taken as ALBUM.
+										if ( szComment.ToUpper().StartsWith("TITLE=") )
 										{
 											strTitle = szComment.Substring( szComment.IndexOf("=")+1 );
 										}
-										else if ( szComment.ToUpper().StartsWith("VERSION") )
+										else if ( szComment.ToUpper().StartsWith("VERSION=") )
 										{
 											strVersion = szComment.Substring( szComment.IndexOf("=")+1 );
 										}
-										else if ( szComment.ToUpper().StartsWith("ALBUM") )
+										else if ( szComment.ToUpper().StartsWith("ALBUM=") )
 										{
 											strAlbum = szComment.Substring( szComment.IndexOf("=")+1 );
 										}
-										else if ( szComment.ToUpper().StartsWith("TRACKNUMBER") )
+										else if ( szComment.ToUpper().StartsWith("TRACKNUMBER=") )
 										{
 											string strTrackNumbers = szComment.Substring( szComment.IndexOf("=")+1 );
 
@@ -163,53 +162,52 @@ namespace Tagging
 												iNumTracks = Convert.ToInt32(  MyUtils.StringUtils.GetFirstInteger( strTrackNumbers.Substring( strTrackNumbers.IndexOf('/')+1 ) ) );
 											}
 										}
-										else if ( szComment.ToUpper().StartsWith("ARTIST") )
+										else if ( szComment.ToUpper().StartsWith("ARTIST=") )
 										{
 											strArtist = szComment.Substring( szComment.IndexOf("=")+1 );
 										}
-										else if ( szComment.ToUpper().StartsWith("PERFORMER") )
+										else if ( szComment.ToUpper().StartsWith("PERFORMER=") )
 										{
 											strPerformer = szComment.Substring( szComment.IndexOf("=")+1 );
 										}
-										else if ( szComment.ToUpper().StartsWith("COPYRIGHT") )
+										else if ( szComment.ToUpper().StartsWith("COPYRIGHT=") )
 										{
 											strCopyright = szComment.Substring( szComment.IndexOf("=")+1 );
 										}
-										else if ( szComment.ToUpper().StartsWith("LICENSE") )
+										else if ( szComment.ToUpper().StartsWith("LICENSE=") )
 										{
 											strLicense = szComment.Substring( szComment.IndexOf("=")+1 );
 										}
-										else if ( szComment.ToUpper().StartsWith("ORGANIZATION") )
+										else if ( szComment.ToUpper().StartsWith("ORGANIZATION=") )
 										{
 											strOrganisation = szComment.Substring( szComment.IndexOf("=")+1 );
 										}
-										else if ( szComment.ToUpper().StartsWith("DESCRIPTION") )
+										else if ( szComment.ToUpper().StartsWith("DESCRIPTION=") )
 										{
 											strDescription = szComment.Substring( szComment.IndexOf("=")+1 );
 										}
-										else if ( szComment.ToUpper().StartsWith("GENRE") )
+										else if ( szComment.ToUpper().StartsWith("GENRE=") )
 										{
 											strGenre = szComment.Substring( szComment.IndexOf("=")+1 );
 										}
-										else if ( szComment.ToUpper().StartsWith("DATE") )
+										else if ( szComment.ToUpper().StartsWith("DATE=") )
 										{
-											// A non-numeric date such as "2004-05-01" makes
-											// Convert.ToInt32 throw, and that aborts the whole load.
-											iYear = Convert.ToInt32( szComment.Substring( szComment.IndexOf("=")+1 ) );
+											// A full date such as "2004-05-01" gives its year.
+											Int32.TryParse( MyUtils.StringUtils.GetFirstInteger( szComment.Substring( szComment.IndexOf("=")+1 ) ), out iYear );
 										}
-										else if ( szComment.ToUpper().StartsWith("LOCATION") )
+										else if ( szComment.ToUpper().StartsWith("LOCATION=") )
 										{
 											strLocation = szComment.Substring( szComment.IndexOf("=")+1 );
 										}
-										else if ( szComment.ToUpper().StartsWith("CONTACT") )
+										else if ( szComment.ToUpper().StartsWith("CONTACT=") )
 										{
 											strContact = szComment.Substring( szComment.IndexOf("=")+1 );
 										}
-										else if ( szComment.ToUpper().StartsWith("ISRC") )
+										else if ( szComment.ToUpper().StartsWith("ISRC=") )
 										{
 											strISRC = szComment.Substring( szComment.IndexOf("=")+1 );
 										}
-										else if ( szComment.ToUpper().StartsWith("COMMENT") )
+										else if ( szComment.ToUpper().StartsWith("COMMENT=") )
 										{
 											strComments = szComment.Substring( szComment.IndexOf("=")+1 );
 										}
@@ -221,6 +219,8 @@ namespace Tagging
 								fs.Seek( blockLength, SeekOrigin.Current );
 								break;
 						}
+						if ( (blockType & 0x80) != 0 )
+							break;
 					}
 				}
 			}
