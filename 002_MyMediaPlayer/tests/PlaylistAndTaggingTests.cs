@@ -88,6 +88,7 @@ namespace MyMediaPlayer.Net.Tests
         private static byte[] Vorbis(string s) { return Cat(LE(s.Length), Text(s)); }
         private static byte[] APEItem(string strKey, string s, int iFlags = 0) { byte[] v = Encoding.UTF8.GetBytes(s); return Cat(LE(v.Length), LE(iFlags), Text(strKey + "\0"), v); }
         private static byte[] UTF16(string s) { return Encoding.Unicode.GetBytes(s + "\0"); }
+        private static byte[] WMAText(string strName, string s) { byte[] n = UTF16(strName), v = UTF16(s); return Cat(BitConverter.GetBytes((short)n.Length), n, new byte[2], BitConverter.GetBytes((short)v.Length), v); }
 
         private static byte[] MakeTaggedFile(string strExt)
         {
@@ -118,7 +119,9 @@ namespace MyMediaPlayer.Net.Tests
                 case ".wma":
                     byte[] desc = Cat(new Guid("75B22633-668E-11CF-A6D9-00AA0062CE6C").ToByteArray(), BitConverter.GetBytes(24L + 10 + 12),
                         BitConverter.GetBytes((short)6), BitConverter.GetBytes((short)6), new byte[6], UTF16("T1"), UTF16("A1"));
-                    return Cat(new Guid("75B22630-668E-11CF-A6D9-00AA0062CE6C").ToByteArray(), BitConverter.GetBytes(30L + desc.Length), LE(1), new byte[] { 1, 2 }, desc);
+                    byte[] ext = Cat(BitConverter.GetBytes((short)2), WMAText("WM/Year", "2001-05-03"), WMAText("WM/BeatsPerMinute", "120.5"));
+                    ext = Cat(new Guid("D2D0A440-E307-11D2-97F0-00A0C95EA850").ToByteArray(), BitConverter.GetBytes(24L + ext.Length), ext);
+                    return Cat(new Guid("75B22630-668E-11CF-A6D9-00AA0062CE6C").ToByteArray(), BitConverter.GetBytes(30L + desc.Length + ext.Length), LE(2), new byte[] { 1, 2 }, desc, ext);
                 default:
                     // APEv2: items, then the footer; a .mpc here also ends with an ID3v1 tag
                     byte[] items = Cat(APEItem("Title", "T1"), APEItem("Artist", "A1"), APEItem("Album", "Al1"), APEItem("Track", "3/9"),
@@ -186,11 +189,13 @@ namespace MyMediaPlayer.Net.Tests
         [Fact]
         public void LoadTag_ReadsYearsOfDatesAndEightBitTexts()
         {
-            // a date, or the year alone, gives the year; a plus sign in 8-bit text stays one byte
+            // a date, or the year alone, gives the year, a fractional BPM its whole part; a plus sign in 8-bit text stays one byte
             Assert.Equal(2001, ((WAVE)TaggingUtils.LoadTag(WriteFile("song.wav", MakeTaggedFile(".wav")))).RecordedDate.Year);
             foreach (string strExt in new[] { ".wav", ".aiff", ".ra" })
                 Assert.Equal("Rock + Roll", TaggingUtils.LoadTag(WriteFile("song" + strExt, MakeTaggedFile(strExt))).Comments);
             Assert.Equal(2001, TaggingUtils.LoadTag(WriteFile("song.flac", MakeTaggedFile(".flac"))).Year);
+            WMA wma = (WMA)TaggingUtils.LoadTag(WriteFile("song.wma", MakeTaggedFile(".wma")));
+            Assert.Equal("2001 120", wma.Year + " " + wma.BPM);
         }
 
         #endregion

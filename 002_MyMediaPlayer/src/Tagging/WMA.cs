@@ -258,7 +258,7 @@ namespace Tagging
                                     // Read The String And Set The Year
                                     sVal = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
                                     sVal = sVal.Replace("\0", String.Empty);
-                                    iYear = Convert.ToInt32(sVal);
+                                    Int32.TryParse(MyUtils.StringUtils.GetFirstInteger(sVal), out iYear);
                                 }
                                 else if (strName == "WM/PartOfSet" && wValueType == (UInt16)DescriptorValueDataTypes.Unicode)
                                 {
@@ -324,7 +324,7 @@ namespace Tagging
                                 {
                                     sVal = Encoding.Unicode.GetString(br.ReadBytes(wValueLength));
                                     sVal = sVal.Replace("\0", String.Empty);
-                                    iBPM = Convert.ToInt32(sVal);
+                                    Int32.TryParse(MyUtils.StringUtils.GetFirstInteger(sVal), out iBPM);
                                 }
                                 else if (strName == "WM/Publisher" && wValueType == (UInt16)DescriptorValueDataTypes.Unicode)
                                 {
@@ -362,7 +362,7 @@ namespace Tagging
                                         BinaryWriter bwcover = null;
                                         try
                                         {
-                                            fscover = File.OpenWrite(name);
+                                            fscover = File.Create(name);
                                             bwcover = new BinaryWriter(fscover);
                                             bwcover.Write(arrValue);
                                         }
@@ -377,7 +377,7 @@ namespace Tagging
                                                 fscover.Close();
                                         }
 
-                                    imgCover = Image.FromFile(name); 
+                                    imgCover = Image.FromStream(new MemoryStream(arrValue));
                                 }
                                 else
                                 {
