@@ -94,7 +94,7 @@ namespace MyMediaPlayer.Net.Tests
         // MP4 atom, RIFF (little-endian size) and AIFF (big-endian size) chunks
         private static byte[] Atom(string strId, params byte[][] body) { byte[] b = Cat(body); return Cat(BE(b.Length + 8), Text(strId), b); }
         private static byte[] Riff(string strId, string s) { return Cat(Text(strId), LE(s.Length), Text(s), new byte[s.Length % 2]); }
-        private static byte[] Aiff(string strId, string s) { return Cat(Text(strId), BE(s.Length), Text(s)); }
+        private static byte[] Aiff(string strId, string s) { return Cat(Text(strId), BE(s.Length), Text(s), new byte[s.Length % 2]); }
         private static byte[] MP4Item(string strId, byte[] data) { return Atom(strId, Atom("data", BE(1), BE(0), data)); }
         private static byte[] ID3Frame(string strId, string s) { return Cat(Text(strId), BE(s.Length + 1), new byte[3], Text(s)); }
         private static byte[] Syncsafe(int i) { return BE((i & 0x7F) | (i & 0x3F80) << 1 | (i & 0x1FC000) << 2); }
@@ -102,6 +102,7 @@ namespace MyMediaPlayer.Net.Tests
         private static byte[] Vorbis(string s) { return Cat(LE(s.Length), Text(s)); }
         private static byte[] APEItem(string strKey, string s, int iFlags = 0) { byte[] v = Encoding.UTF8.GetBytes(s); return Cat(LE(v.Length), LE(iFlags), Text(strKey + "\0"), v); }
         private static byte[] UTF16(string s) { return Encoding.Unicode.GetBytes(s + "\0"); }
+        private static byte[] WMAText(string strName, string s) { byte[] n = UTF16(strName), v = UTF16(s); return Cat(BitConverter.GetBytes((short)n.Length), n, new byte[2], BitConverter.GetBytes((short)v.Length), v); }
 
         private static byte[] MakeTaggedFile(string strExt)
         {
@@ -118,22 +119,24 @@ namespace MyMediaPlayer.Net.Tests
                     byte[] meta = Atom("meta", BE(0), Atom("hdlr", BE(0), BE(0), Text("mdirappl"), new byte[9]), ilst, Atom("free", new byte[8]));
                     return Cat(Atom("ftyp", Text("M4A "), BE(0), Text("M4A mp42")), Atom("mdat", new byte[16]), Atom("moov", Atom("mvhd", new byte[100]), Atom("udta", meta)));
                 case ".flac":
-                    byte[] comments = Cat(Vorbis("test"), LE(4), Vorbis("TITLE=T1"), Vorbis("ARTIST=A1"), Vorbis("ALBUM=Al1"), Vorbis("TRACKNUMBER=3/9"));
+                    byte[] comments = Cat(Vorbis("test"), LE(6), Vorbis("TITLE=T1"), Vorbis("ARTIST=A1"), Vorbis("ALBUM=Al1"), Vorbis("ALBUMARTIST=AA1"), Vorbis("TRACKNUMBER=3/9"), Vorbis("DATE=2001-05-03"));
                     return Cat(Text("fLaC"), new byte[] { 0 }, BE(34, 3), new byte[34], new byte[] { 0x84 }, BE(comments.Length, 3), comments); // the comments are the last block
                 case ".wav":
-                    byte[] info = Cat(Text("INFO"), Riff("INAM", "T1\0"), Riff("IART", "A1\0"));
-                    byte[] chunks = Cat(Text("WAVE"), Text("fmt "), LE(16), new byte[] { 1, 0, 1, 0, 0x40, 0x1F, 0, 0, 0x80, 0x3E, 0, 0, 2, 0, 16, 0 },
-                        Text("LIST"), LE(info.Length), info, Text("data"), LE(4), new byte[4]);
+                    byte[] info = Cat(Text("INFO"), Riff("INAM", "T1\0"), Riff("IART", "A1\0"), Riff("ICMT", "Rock + Roll\0"), Riff("ICRD", "2001\0"));
+                    byte[] chunks = Cat(Text("WAVE"), Text("fmt "), LE(16), new byte[] { 1, 0, 1, 0, 0x40, 0x1F, 0, 0, 0x40, 0x1F, 0, 0, 1, 0, 8, 0 },
+                        Riff("data", "\x80\x80\x80"), Text("LIST"), LE(info.Length), info); // an odd count of 8-bit samples, then the tag as the last chunk
                     return Cat(Text("RIFF"), LE(chunks.Length), chunks);
                 case ".aiff":
-                    byte[] form = Cat(Text("AIFF"), Aiff("NAME", "T1"), Aiff("AUTH", "A1"), Aiff("COMM", new string('\0', 18)), Aiff("SSND", new string('\0', 8)));
+                    byte[] form = Cat(Text("AIFF"), Aiff("ANNO", "Rock + Roll"), Aiff("NAME", "T1"), Aiff("AUTH", "A1"), Aiff("COMM", new string('\0', 18)), Aiff("SSND", new string('\0', 8)));
                     return Cat(Text("FORM"), BE(form.Length), form);
                 case ".ra":
-                    return Cat(Text(".RMF"), BE(18), new byte[10], Text("CONT"), BE(22), new byte[2], BE(2, 2), Text("T1"), BE(2, 2), Text("A1"), new byte[4]);
+                    return Cat(Text(".RMF"), BE(18), new byte[10], Text("CONT"), BE(33), new byte[2], BE(2, 2), Text("T1"), BE(2, 2), Text("A1"), BE(0, 2), BE(11, 2), Text("Rock + Roll"));
                 case ".wma":
                     byte[] desc = Cat(new Guid("75B22633-668E-11CF-A6D9-00AA0062CE6C").ToByteArray(), BitConverter.GetBytes(24L + 10 + 12),
                         BitConverter.GetBytes((short)6), BitConverter.GetBytes((short)6), new byte[6], UTF16("T1"), UTF16("A1"));
-                    return Cat(new Guid("75B22630-668E-11CF-A6D9-00AA0062CE6C").ToByteArray(), BitConverter.GetBytes(30L + desc.Length), LE(1), new byte[] { 1, 2 }, desc);
+                    byte[] ext = Cat(BitConverter.GetBytes((short)2), WMAText("WM/Year", "2001-05-03"), WMAText("WM/BeatsPerMinute", "120.5"));
+                    ext = Cat(new Guid("D2D0A440-E307-11D2-97F0-00A0C95EA850").ToByteArray(), BitConverter.GetBytes(24L + ext.Length), ext);
+                    return Cat(new Guid("75B22630-668E-11CF-A6D9-00AA0062CE6C").ToByteArray(), BitConverter.GetBytes(30L + desc.Length + ext.Length), LE(2), new byte[] { 1, 2 }, desc, ext);
                 default:
                     // APEv2: items, then the footer; a .mpc here also ends with an ID3v1 tag
                     byte[] items = Cat(APEItem("Title", "T1"), APEItem("Artist", "A1"), APEItem("Album", "Al1"), APEItem("Track", "3/9"),
@@ -204,6 +207,26 @@ namespace MyMediaPlayer.Net.Tests
             Assert.Null(TaggingUtils.LoadTag(WriteFile("song.ogg", Cat(Text("OggS"), new byte[60]))));
             Assert.Null(TaggingUtils.LoadTag(WriteFile("broken.ra", Text(".RMF\0"))));
             Assert.Null(TaggingUtils.LoadTag(Path.Combine(strDir, "missing.flac")));
+        }
+
+        [Fact]
+        public void LoadTag_LetsGoOfAFileItCannotRead()
+        {
+            // a file cut short can be written again once its load has failed
+            Assert.Null(TaggingUtils.LoadTag(WriteFile("cut.wma", MakeTaggedFile(".wma").Take(60).ToArray())));
+            WriteFile("cut.wma", new byte[0]);
+        }
+
+        [Fact]
+        public void LoadTag_ReadsYearsOfDatesAndEightBitTexts()
+        {
+            // a date, or the year alone, gives the year, a fractional BPM its whole part; a plus sign in 8-bit text stays one byte
+            Assert.Equal(2001, ((WAVE)TaggingUtils.LoadTag(WriteFile("song.wav", MakeTaggedFile(".wav")))).RecordedDate.Year);
+            foreach (string strExt in new[] { ".wav", ".aiff", ".ra" })
+                Assert.Equal("Rock + Roll", TaggingUtils.LoadTag(WriteFile("song" + strExt, MakeTaggedFile(strExt))).Comments);
+            Assert.Equal(2001, TaggingUtils.LoadTag(WriteFile("song.flac", MakeTaggedFile(".flac"))).Year);
+            WMA wma = (WMA)TaggingUtils.LoadTag(WriteFile("song.wma", MakeTaggedFile(".wma")));
+            Assert.Equal("2001 120", wma.Year + " " + wma.BPM);
         }
 
         #endregion
