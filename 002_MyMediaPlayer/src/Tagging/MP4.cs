@@ -126,7 +126,7 @@ namespace Tagging
                                         break;
                                     case "©day":
                                         // The year leads a date such as "2004-05-01".
-                                        iYear = Convert.ToInt32(MyUtils.StringUtils.GetFirstInteger(Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)))));
+                                        Int32.TryParse(MyUtils.StringUtils.GetFirstInteger(Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)))), out iYear);
                                         break;
                                     case "©nam":
                                         strTitle = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
