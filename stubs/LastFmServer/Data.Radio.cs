@@ -16,6 +16,8 @@ namespace LastFmServer
         public int Next;
         /// <summary>The track whose stream the session fetched last.</summary>
         public Track Streamed;
+        /// <summary>Whether discovery mode applies: not on stations of a user's own music or a playlist.</summary>
+        public bool SupportsDiscovery { get { return StationType != "user" && StationType != "playlist"; } }
     }
 
     public partial class Data
@@ -95,15 +97,19 @@ namespace LastFmServer
             return lstTags.Any(t => string.Equals(t.Name, strName, StringComparison.OrdinalIgnoreCase) && string.Equals(t.User, strUser, StringComparison.OrdinalIgnoreCase));
         }
 
-        /// <summary>Hands out the station's next tracks (five at most, going round) and returns their stream ids.</summary>
-        public List<int> HandOut(RadioSession rs)
+        /// <summary>Hands out the station's next tracks (five at most, going round once) and returns their stream ids;
+        /// in discovery mode, where the station supports it, the tracks the session's user has played are passed over.</summary>
+        public List<int> HandOut(RadioSession rs, bool bDiscovery)
         {
+            User user = bDiscovery && rs.SupportsDiscovery ? FindUser(rs.User) : null;
             List<int> lstIds = new List<int>();
-            for (int i = 0; i < Math.Min(5, rs.Tracks.Count); i++)
+            for (int i = 0; i < rs.Tracks.Count && lstIds.Count < 5; i++)
             {
-                RadioStreams.Add(rs.Tracks[rs.Next]);
-                lstIds.Add(RadioStreams.Count - 1);
+                Track track = rs.Tracks[rs.Next];
                 rs.Next = (rs.Next + 1) % rs.Tracks.Count;
+                if (user != null && user.Plays.Any(p => p.Track == track)) continue;
+                RadioStreams.Add(track);
+                lstIds.Add(RadioStreams.Count - 1);
             }
             return lstIds;
         }

@@ -27,7 +27,7 @@ namespace LastFmServer
                 new XElement("type", rs.StationType),
                 new XElement("name", rs.StationName),
                 new XElement("url", call.BaseUrl + "listen/" + rs.StationPath),
-                new XElement("supportsdiscovery", 1));
+                new XElement("supportsdiscovery", rs.SupportsDiscovery ? 1 : 0));
         }
 
         [Method("radio.getPlaylist", NeedsSession = true)]
@@ -35,14 +35,14 @@ namespace LastFmServer
         {
             RadioSession rs = call.Data.FindRadioSession(call["sk"]);
             if (rs == null || rs.Tracks == null) throw new LfmException(25, "Radio Not Found - Tune a station first");
-            return Xspf(call.Data, rs, call.BaseUrl);
+            return Xspf(call.Data, rs, call.BaseUrl, call["discovery"] == "1");
         }
 
         /// <summary>An xspf playlist of the station's next tracks, located on this server.</summary>
-        static XElement Xspf(Data data, RadioSession rs, string strBaseUrl)
+        static XElement Xspf(Data data, RadioSession rs, string strBaseUrl, bool bDiscovery)
         {
             XElement xTrackList = new XElement(xspf + "trackList");
-            foreach (int iId in data.HandOut(rs))
+            foreach (int iId in data.HandOut(rs, bDiscovery))
             {
                 Track track = data.RadioStreams[iId];
                 xTrackList.Add(new XElement(xspf + "track",

@@ -64,7 +64,7 @@ namespace LastFmServer
             lock (data)
             {
                 RadioSession rs = data.FindRadioSession(ctx.Request.QueryString["sk"]);
-                if (rs != null && rs.Tracks != null) xPlaylist = Xspf(data, rs, "http://" + ctx.Request.Url.Authority + "/");
+                if (rs != null && rs.Tracks != null) xPlaylist = Xspf(data, rs, "http://" + ctx.Request.Url.Authority + "/", ctx.Request.QueryString["discovery"] == "1");
             }
             if (xPlaylist == null) ctx.Response.StatusCode = 400;
             Answer(ctx, "text/xml; charset=utf-8", Encoding.UTF8.GetBytes(xPlaylist == null ? "No station tuned." : xPlaylist.ToString()));

@@ -7,9 +7,11 @@ Namespace API20.Types
         Inherits RadioPlaylistBase
 
         Private m_session As Session
+        Private m_discovery As Boolean = True
 
-        Public Sub New(ByVal session As Session)
+        Public Sub New(ByVal session As Session, Optional ByVal discovery As Boolean = True)
             m_session = session
+            m_discovery = discovery
         End Sub
 
         Friend Sub New(ByVal session As Session, ByVal tracks As List(Of PlaylistTrack))
@@ -18,10 +20,11 @@ Namespace API20.Types
         End Sub
 
         ''' <summary>
-        ''' Fetches a playlist of the session's station with Settings20.AuthData, discovery and rtp on.
+        ''' Fetches a playlist of the session's station with Settings20.AuthData, rtp on, and discovery
+        ''' as given to New (on by default).
         ''' </summary>
         Public Overrides Sub Init()
-            Dim request As New Radio.RadioGetPlaylist(True, True)
+            Dim request As New Radio.RadioGetPlaylist(m_discovery, True)
             request.AuthData = Settings20.AuthData
             request.Session = m_session
             request.Start()
