@@ -33,7 +33,7 @@ Public Class RadioTests
         Dim changed As New List(Of PlaylistTrack)
         AddHandler client.TrackChanged, Sub(ByRef t As PlaylistTrack) changed.Add(t)
 
-        Assert.Equal("The Lantern Keepers Similar Artists", client.ChangeStation(StationUrlBuilder.GetArtistStation("The Lantern Keepers")).Name)
+        Assert.Equal("The Lantern Keepers Similar Artists", client.ChangeStation(StationUrlBuilder.GetArtistStation("The Lantern Keepers"), False).Name)
         Assert.True(client.FetchPlaylist())
         Dim first As PlaylistTrack = client.NextTrack()
         Assert.Equal("Harbour Lights", first.Title)
@@ -42,6 +42,11 @@ Public Class RadioTests
         Assert.Equal({first, second}, changed)
         Assert.Same(second, client.Playlist.CurrentTrack)
         AssertWavStream(client.GetTrackStream())
+
+        ' Tuning fetches the new playlist; discovery passes over Harbour Lights, which bob has played.
+        client.DiscoveryMode = True
+        client.ChangeStation(StationUrlBuilder.GetArtistStation("The Lantern Keepers"))
+        Assert.Equal("Paper Boats", client.NextTrack().Title)
     End Sub
 
     <Fact>
@@ -62,6 +67,10 @@ Public Class RadioTests
         Assert.Equal(track.Artist, meta.Artist)
         Dim second As PlaylistTrack = client.NextTrack()
         Assert.Equal({track, second}, changed)
+
+        client.ChangeStation(New StationUrl(StationUrlBuilder.GetArtistStation("Mira Sol")))
+        AssertWavStream(client.GetTrackStream())
+        Assert.Equal("Mira Sol", client.Playlist.CurrentTrack.Artist)
     End Sub
 
     <Fact>

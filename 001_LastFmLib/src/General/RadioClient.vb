@@ -113,6 +113,7 @@ Public Class RadioClient
         request.Start()
         If request.succeeded Then
             m_currentStation = request.Station
+            If autoFetchPlaylist Then FetchPlaylist()
             Return request.Station
         Else
             Return Nothing
@@ -379,6 +380,7 @@ Public Class RadioClient20
         If req.Succeeded Then
             ' CurrentStation changes only on success. A failed tune keeps the old station.
             m_currentStation = req.Result
+            If autoFetchPlaylist Then FetchPlaylist()
             Return req.Result
         Else
             Return Nothing
