@@ -81,6 +81,17 @@ Public Class RadioTests
     End Sub
 
     <Fact>
+    Public Sub NoStreamWhenNoStationWasTuned()
+        Dim client As RadioClient = RadioClient.Create(New LastFmUser("carol", New MD5Hash("carol-pw")))
+        Assert.True(client.Login())
+        Assert.False(client.FetchPlaylist())
+        Assert.Null(client.GetTrackStream())
+        Dim client20 As RadioClient20 = RadioClient20.Create(New LastFmAuthMethods().GetMobileSession("carol", New MD5Hash("carol-pw")))
+        Assert.False(client20.FetchPlaylist())
+        Assert.Null(client20.GetTrackStream())
+    End Sub
+
+    <Fact>
     Public Sub BuiltStationUrlsTuneTheirTracks()
         Dim radio As New LastFmRadioMethods
         radio.Session = New LastFmAuthMethods().GetMobileSession("alice", New MD5Hash("alice-pw"))

@@ -158,6 +158,7 @@ Public Class RadioClient
         ' before anything could create it. If no track is current and tracks exist, one step
         ' forward makes a current track.
         If m_playlist.currentTrack Is Nothing And m_playlist.GetTrackList.Count > 0 Then Me.NextTrack()
+        If m_playlist.currentTrack Is Nothing Then Return Nothing
 
         Dim loc As Uri = m_playlist.currentTrack.DefaultStreamLocation
         Dim req As HttpWebRequest = HttpWebRequest.CreateDefault(loc)
@@ -409,6 +410,7 @@ Public Class RadioClient20
         ' Precondition: m_playlist must already exist. The method advances only while the playlist
         ' reports content left.
         If m_playlist.CurrentTrack Is Nothing And Not m_playlist.IsOutOfContent Then Me.NextTrack()
+        If m_playlist.CurrentTrack Is Nothing Then Return Nothing
 
         Dim loc As Uri = m_playlist.CurrentTrack.DefaultStreamLocation
         Dim req As HttpWebRequest = HttpWebRequest.CreateDefault(loc)
