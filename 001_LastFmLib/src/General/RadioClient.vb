@@ -178,6 +178,7 @@ Public Class RadioClient
             ' caller owns the returned response and must close it to release the connection.
             resp = CType(req.GetResponse, HttpWebResponse)
         Catch ex As WebException
+            If Not ex.Response Is Nothing Then ex.Response.Close()
             Return Nothing
         End Try
 
@@ -423,6 +424,7 @@ Public Class RadioClient20
         Try
             resp = CType(req.GetResponse, HttpWebResponse)
         Catch ex As WebException
+            If Not ex.Response Is Nothing Then ex.Response.Close()
             Return Nothing
         End Try
 
