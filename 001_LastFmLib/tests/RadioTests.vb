@@ -108,6 +108,9 @@ Public Class RadioTests
         Assert.True(playlists.AddTrack(created.Id, "Quiet Engines", "Drift"))
         radio.Tune(StationUrlBuilder.GetUserPlaylistStation(created.Id, False))
         Assert.Equal("Drift", radio.GetPlaylist().NextTrack.Title)
+        Assert.True(New LastFmTrackMethods With {.Session = radio.Session}.AddTags("Mira Sol", "Ultraviolet", New List(Of String) From {"lo/fi"}))
+        radio.Tune(StationUrlBuilder.GetUserTagStation("alice", "lo/fi"))
+        Assert.Equal("Ultraviolet", radio.GetPlaylist().NextTrack.Title)
 
         Dim empty As New Radio.RadioTune(StationUrlBuilder.GetGlobalTagStation("polka"), "")
         empty.AuthData = Settings20.AuthData

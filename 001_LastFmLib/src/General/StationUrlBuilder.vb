@@ -11,9 +11,9 @@ Public MustInherit Class StationUrlBuilder
     ''' <returns></returns>
     ''' <remarks></remarks>
     Shared Function GetGlobalTagStation(ByVal tagname As String) As Uri
-        ' Names are inserted as given, without escaping. The Uri constructor throws
-        ' UriFormatException if the result is not a valid URI.
-        Return New Uri("lastfm://globaltags/" & tagname)
+        ' Each name is escaped as one path segment, so a slash, question mark or hash sign in it
+        ' stays part of the name.
+        Return New Uri("lastfm://globaltags/" & Uri.EscapeDataString(tagname))
     End Function
 
     ''' <summary>
@@ -23,7 +23,7 @@ Public MustInherit Class StationUrlBuilder
     ''' <returns></returns>
     ''' <remarks></remarks>
     Shared Function GetArtistStation(ByVal artist As String) As Uri
-        Return New Uri("lastfm://artist/" & artist & "/similar")
+        Return New Uri("lastfm://artist/" & Uri.EscapeDataString(artist) & "/similar")
     End Function
 
     ''' <summary>
@@ -33,7 +33,7 @@ Public MustInherit Class StationUrlBuilder
     ''' <returns></returns>
     ''' <remarks></remarks>
     Shared Function GetUserCollectionStation(ByVal user As String) As Uri
-        Return New Uri("lastfm://user/" & user & "/personal")
+        Return New Uri("lastfm://user/" & Uri.EscapeDataString(user) & "/personal")
     End Function
 
     ''' <summary>
@@ -43,7 +43,7 @@ Public MustInherit Class StationUrlBuilder
     ''' <returns></returns>
     ''' <remarks></remarks>
     Shared Function GetUserLovedTracksStation(ByVal user As String) As Uri
-        Return New Uri("lastfm://user/" & user & "/loved")
+        Return New Uri("lastfm://user/" & Uri.EscapeDataString(user) & "/loved")
     End Function
 
     ''' <summary>
@@ -64,7 +64,7 @@ Public MustInherit Class StationUrlBuilder
     ''' <returns></returns>
     ''' <remarks></remarks>
     Shared Function GetUserTagStation(ByVal user As String, ByVal tagname As String)
-        Return New Uri("lastfm://usertags/" & user & "/" & tagname)
+        Return New Uri("lastfm://usertags/" & Uri.EscapeDataString(user) & "/" & Uri.EscapeDataString(tagname))
     End Function
 
     ''' <summary>
