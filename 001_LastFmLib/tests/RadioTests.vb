@@ -50,6 +50,19 @@ Public Class RadioTests
     End Sub
 
     <Fact>
+    Public Sub Client20FetchesWithItsOwnAuthData()
+        Dim client As RadioClient20 = RadioClient20.Create(New LastFmAuthMethods().GetMobileSession("carol", New MD5Hash("carol-pw")))
+        Dim saved As AuthData = Settings20.AuthData
+        Settings20.AuthData = Nothing
+        Try
+            Assert.NotNull(client.ChangeStation(StationUrlBuilder.GetGlobalTagStation("jazz")))
+            Assert.Equal("Ben Okafor Trio", client.NextTrack().Artist)
+        Finally
+            Settings20.AuthData = saved
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Client10LogsInTunesStreamsAndNamesTheTrack()
         Dim client As RadioClient = RadioClient.Create(New LastFmUser("carol", New MD5Hash("carol-pw")))
         Dim changed As New List(Of PlaylistTrack)

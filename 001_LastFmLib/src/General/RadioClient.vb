@@ -397,7 +397,7 @@ Public Class RadioClient20
     Function FetchPlaylist() As Boolean
         ' Assigning the WithEvents field moves the TrackChanged handler below onto the new
         ' playlist and detaches it from the old one.
-        m_playlist = New API20.Types.RadioPlaylist20(m_session, m_discovery)
+        m_playlist = New API20.Types.RadioPlaylist20(m_session, m_discovery, m_auth)
         m_playlist.Init()
         Return Not m_playlist.IsOutOfContent
     End Function
