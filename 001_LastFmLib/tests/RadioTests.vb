@@ -33,7 +33,7 @@ Public Class RadioTests
         Dim changed As New List(Of PlaylistTrack)
         AddHandler client.TrackChanged, Sub(ByRef t As PlaylistTrack) changed.Add(t)
 
-        Assert.Equal("The Lantern Keepers Similar Artists", client.ChangeStation(StationUrlBuilder.GetArtistStation("The Lantern Keepers")).Name)
+        Assert.Equal("The Lantern Keepers Similar Artists", client.ChangeStation(StationUrlBuilder.GetArtistStation("The Lantern Keepers"), False).Name)
         Assert.True(client.FetchPlaylist())
         Dim first As PlaylistTrack = client.NextTrack()
         Assert.Equal("Harbour Lights", first.Title)
@@ -42,6 +42,24 @@ Public Class RadioTests
         Assert.Equal({first, second}, changed)
         Assert.Same(second, client.Playlist.CurrentTrack)
         AssertWavStream(client.GetTrackStream())
+
+        ' Tuning fetches the new playlist; discovery passes over Harbour Lights, which bob has played.
+        client.DiscoveryMode = True
+        client.ChangeStation(StationUrlBuilder.GetArtistStation("The Lantern Keepers"))
+        Assert.Equal("Paper Boats", client.NextTrack().Title)
+    End Sub
+
+    <Fact>
+    Public Sub Client20FetchesWithItsOwnAuthData()
+        Dim client As RadioClient20 = RadioClient20.Create(New LastFmAuthMethods().GetMobileSession("carol", New MD5Hash("carol-pw")))
+        Dim saved As AuthData = Settings20.AuthData
+        Settings20.AuthData = Nothing
+        Try
+            Assert.NotNull(client.ChangeStation(StationUrlBuilder.GetGlobalTagStation("jazz")))
+            Assert.Equal("Ben Okafor Trio", client.NextTrack().Artist)
+        Finally
+            Settings20.AuthData = saved
+        End Try
     End Sub
 
     <Fact>
@@ -62,6 +80,10 @@ Public Class RadioTests
         Assert.Equal(track.Artist, meta.Artist)
         Dim second As PlaylistTrack = client.NextTrack()
         Assert.Equal({track, second}, changed)
+
+        client.ChangeStation(New StationUrl(StationUrlBuilder.GetArtistStation("Mira Sol")))
+        AssertWavStream(client.GetTrackStream())
+        Assert.Equal("Mira Sol", client.Playlist.CurrentTrack.Artist)
     End Sub
 
     <Fact>
@@ -69,6 +91,17 @@ Public Class RadioTests
         Assert.False(RadioClient.Create(New LastFmUser("carol", New MD5Hash("wrong"))).Login())
         Assert.Throws(Of NullReferenceException)(Sub() RadioClient.Create(Nothing))
         Assert.Throws(Of ArgumentException)(Sub() RadioClient.Create(New LastFmUser("carol", Nothing)))
+    End Sub
+
+    <Fact>
+    Public Sub NoStreamWhenNoStationWasTuned()
+        Dim client As RadioClient = RadioClient.Create(New LastFmUser("carol", New MD5Hash("carol-pw")))
+        Assert.True(client.Login())
+        Assert.False(client.FetchPlaylist())
+        Assert.Null(client.GetTrackStream())
+        Dim client20 As RadioClient20 = RadioClient20.Create(New LastFmAuthMethods().GetMobileSession("carol", New MD5Hash("carol-pw")))
+        Assert.False(client20.FetchPlaylist())
+        Assert.Null(client20.GetTrackStream())
     End Sub
 
     <Fact>
@@ -88,6 +121,9 @@ Public Class RadioTests
         Assert.True(playlists.AddTrack(created.Id, "Quiet Engines", "Drift"))
         radio.Tune(StationUrlBuilder.GetUserPlaylistStation(created.Id, False))
         Assert.Equal("Drift", radio.GetPlaylist().NextTrack.Title)
+        Assert.True(New LastFmTrackMethods With {.Session = radio.Session}.AddTags("Mira Sol", "Ultraviolet", New List(Of String) From {"lo/fi"}))
+        radio.Tune(StationUrlBuilder.GetUserTagStation("alice", "lo/fi"))
+        Assert.Equal("Ultraviolet", radio.GetPlaylist().NextTrack.Title)
 
         Dim empty As New Radio.RadioTune(StationUrlBuilder.GetGlobalTagStation("polka"), "")
         empty.AuthData = Settings20.AuthData

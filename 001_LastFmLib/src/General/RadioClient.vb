@@ -113,6 +113,7 @@ Public Class RadioClient
         request.Start()
         If request.succeeded Then
             m_currentStation = request.Station
+            If autoFetchPlaylist Then FetchPlaylist()
             Return request.Station
         Else
             Return Nothing
@@ -157,6 +158,7 @@ Public Class RadioClient
         ' before anything could create it. If no track is current and tracks exist, one step
         ' forward makes a current track.
         If m_playlist.currentTrack Is Nothing And m_playlist.GetTrackList.Count > 0 Then Me.NextTrack()
+        If m_playlist.currentTrack Is Nothing Then Return Nothing
 
         Dim loc As Uri = m_playlist.currentTrack.DefaultStreamLocation
         Dim req As HttpWebRequest = HttpWebRequest.CreateDefault(loc)
@@ -176,6 +178,7 @@ Public Class RadioClient
             ' caller owns the returned response and must close it to release the connection.
             resp = CType(req.GetResponse, HttpWebResponse)
         Catch ex As WebException
+            If Not ex.Response Is Nothing Then ex.Response.Close()
             Return Nothing
         End Try
 
@@ -379,6 +382,7 @@ Public Class RadioClient20
         If req.Succeeded Then
             ' CurrentStation changes only on success. A failed tune keeps the old station.
             m_currentStation = req.Result
+            If autoFetchPlaylist Then FetchPlaylist()
             Return req.Result
         Else
             Return Nothing
@@ -393,7 +397,7 @@ Public Class RadioClient20
     Function FetchPlaylist() As Boolean
         ' Assigning the WithEvents field moves the TrackChanged handler below onto the new
         ' playlist and detaches it from the old one.
-        m_playlist = New API20.Types.RadioPlaylist20(m_session)
+        m_playlist = New API20.Types.RadioPlaylist20(m_session, m_discovery, m_auth)
         m_playlist.Init()
         Return Not m_playlist.IsOutOfContent
     End Function
@@ -407,6 +411,7 @@ Public Class RadioClient20
         ' Precondition: m_playlist must already exist. The method advances only while the playlist
         ' reports content left.
         If m_playlist.CurrentTrack Is Nothing And Not m_playlist.IsOutOfContent Then Me.NextTrack()
+        If m_playlist.CurrentTrack Is Nothing Then Return Nothing
 
         Dim loc As Uri = m_playlist.CurrentTrack.DefaultStreamLocation
         Dim req As HttpWebRequest = HttpWebRequest.CreateDefault(loc)
@@ -419,6 +424,7 @@ Public Class RadioClient20
         Try
             resp = CType(req.GetResponse, HttpWebResponse)
         Catch ex As WebException
+            If Not ex.Response Is Nothing Then ex.Response.Close()
             Return Nothing
         End Try
 
