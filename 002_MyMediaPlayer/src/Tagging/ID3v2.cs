@@ -360,292 +360,298 @@ namespace Tagging
             FileStream fs = File.OpenRead(Filename);
             // Create a Binary Reader on the FileStream
             BinaryReader br = new BinaryReader(fs, System.Text.Encoding.UTF8);
-            // Represent the first 3 chars as an ID3 File Identifier (not a frame ID identifer)
-            string tagIdentifier = new string(br.ReadChars(3)); // Tag begins with "ID3"
-            if (tagIdentifier == "ID3")
+            try
             {
-                byte majorVersion = br.ReadByte(); // Major VERSION # of the tag. (If this was 4, it's an ID3v2.4 tag) 
-                byte revisionNum = br.ReadByte(); // ReVISION # of tag - easier code reading if we read it.
-                byte headerFlags = br.ReadByte(); // Header flags.
-                uint tagSize = FileUtils.FromSyncsafe(FileUtils.SwapUInt32(br.ReadUInt32()));
-                if ((headerFlags & (byte)HeaderFlags.ExtendedHeader) == (byte)HeaderFlags.ExtendedHeader)
+                // Represent the first 3 chars as an ID3 File Identifier (not a frame ID identifer)
+                string tagIdentifier = new string(br.ReadChars(3)); // Tag begins with "ID3"
+                if (tagIdentifier == "ID3")
                 {
-                    //EXTENDED HEADER SKIPPER - BETWEEN HEADER + FRAMES
-                    uint iExtendedHeaderLength = FileUtils.SwapUInt32(br.ReadUInt32());
-                    if (majorVersion == 4)
-                        iExtendedHeaderLength = FileUtils.FromSyncsafe(iExtendedHeaderLength) - 4;
-                    fs.Seek(iExtendedHeaderLength, SeekOrigin.Current);
-                }
-
-                while (fs.Position <= tagSize) // a 10-byte frame header still fits before the tag ends at 10 + tagSize
-                {
-                    try
+                    byte majorVersion = br.ReadByte(); // Major VERSION # of the tag. (If this was 4, it's an ID3v2.4 tag) 
+                    byte revisionNum = br.ReadByte(); // ReVISION # of tag - easier code reading if we read it.
+                    byte headerFlags = br.ReadByte(); // Header flags.
+                    uint tagSize = FileUtils.FromSyncsafe(FileUtils.SwapUInt32(br.ReadUInt32()));
+                    if ((headerFlags & (byte)HeaderFlags.ExtendedHeader) == (byte)HeaderFlags.ExtendedHeader)
                     {
-                        char[] frameID = br.ReadChars(4); // A frame is 4 chars - compare later.
-                        int iFrameSize = (int)FileUtils.SwapUInt32(br.ReadUInt32());
+                        //EXTENDED HEADER SKIPPER - BETWEEN HEADER + FRAMES
+                        uint iExtendedHeaderLength = FileUtils.SwapUInt32(br.ReadUInt32());
                         if (majorVersion == 4)
-                            iFrameSize = (int)FileUtils.FromSyncsafe((uint)iFrameSize);
+                            iExtendedHeaderLength = FileUtils.FromSyncsafe(iExtendedHeaderLength) - 4;
+                        fs.Seek(iExtendedHeaderLength, SeekOrigin.Current);
+                    }
 
-                        byte flag1 = br.ReadByte(); // 2 bytes for a flag (not really, we don't need to pare this)
-                        byte flag2 = br.ReadByte();
+                    while (fs.Position <= tagSize) // a 10-byte frame header still fits before the tag ends at 10 + tagSize
+                    {
+                        try
+                        {
+                            char[] frameID = br.ReadChars(4); // A frame is 4 chars - compare later.
+                            int iFrameSize = (int)FileUtils.SwapUInt32(br.ReadUInt32());
+                            if (majorVersion == 4)
+                                iFrameSize = (int)FileUtils.FromSyncsafe((uint)iFrameSize);
 
-                        // A frame can never extend past the end of the file
-                        if ((iFrameSize < 0) || (iFrameSize > fs.Length - fs.Position))
-                        {
-                            break;
-                        }
+                            byte flag1 = br.ReadByte(); // 2 bytes for a flag (not really, we don't need to pare this)
+                            byte flag2 = br.ReadByte();
 
-                        if (IsFrameEquals(frameID, "TCON"))
-                        {
-                            strGenre = ReadFrameString(fs, iFrameSize - 1);
-                        }
-                        else if (IsFrameEquals(frameID, "TIT2"))
-                        {
-                            strTitle = ReadFrameString(fs, iFrameSize - 1);
-                        }
-                        else if (IsFrameEquals(frameID, "TIT3"))
-                        {
-                            strTitleDescription = ReadFrameString(fs, iFrameSize - 1);
-                        }
-                        else if (IsFrameEquals(frameID, "TALB"))
-                        {
-                            strAlbum = ReadFrameString(fs, iFrameSize - 1);
-                        }
-                        else if (IsFrameEquals(frameID, "TOAL"))
-                        {
-                            strOriginalAlbum = ReadFrameString(fs, iFrameSize - 1);
-                        }
-                        else if (IsFrameEquals(frameID, "TPE1"))
-                        {
-                            strArtist = ReadFrameString(fs, iFrameSize - 1);
-                        }
-                        else if (IsFrameEquals(frameID, "TPE2"))
-                        {
-                            strBand = ReadFrameString(fs, iFrameSize - 1);
-                        }
-                        else if (IsFrameEquals(frameID, "TPE3"))
-                        {
-                            strConductor = ReadFrameString(fs, iFrameSize - 1);
-                        }
-                        else if (IsFrameEquals(frameID, "TPE4"))
-                        {
-                            strRemixedBy = ReadFrameString(fs, iFrameSize - 1);
-                        }
-                        else if (IsFrameEquals(frameID, "TOPE"))
-                        {
-                            strOriginalArtist = ReadFrameString(fs, iFrameSize - 1);
-                        }
-                        else if (IsFrameEquals(frameID, "TEXT"))
-                        {
-                            strLyricist = ReadFrameString(fs, iFrameSize - 1);
-                        }
-                        else if (IsFrameEquals(frameID, "TOLY"))
-                        {
-                            strOriginalLyricist = ReadFrameString(fs, iFrameSize - 1);
-                        }
-                        else if (IsFrameEquals(frameID, "TCOM"))
-                        {
-                            strComposer = ReadFrameString(fs, iFrameSize - 1);
-                        }
-                        else if (IsFrameEquals(frameID, "TENC"))
-                        {
-                            strEncodedBy = ReadFrameString(fs, iFrameSize - 1);
-                        }
-                        else if (IsFrameEquals(frameID, "TRCK"))
-                        {
-                            string strTrackNo = ReadFrameString(fs, iFrameSize - 1);
-                            iTrackNum = Convert.ToInt32(StringUtils.GetFirstInteger(strTrackNo));
-                            if (strTrackNo.IndexOf("/") >= 0)
-                                iNumTracks = Convert.ToInt32(StringUtils.GetFirstInteger(strTrackNo.Substring(strTrackNo.IndexOf("/") + 1)));
-                        }
-                        else if (IsFrameEquals(frameID, "TPOS"))
-                        {
-                            string strDiscNo = ReadFrameString(fs, iFrameSize - 1);
-                            iDiscNum = Convert.ToInt32(StringUtils.GetFirstInteger(strDiscNo));
-                            if (strDiscNo.IndexOf("/") >= 0)
-                                iNumDiscs = Convert.ToInt32(StringUtils.GetFirstInteger(strDiscNo.Substring(strDiscNo.IndexOf("/") + 1)));
-                        }
-                        else if (IsFrameEquals(frameID, "WCOM"))
-                        {
-                            strCommercialInfo = new string(br.ReadChars(iFrameSize));
-                        }
-                        else if (IsFrameEquals(frameID, "WCOP"))
-                        {
-                            strCopyrightWebPage = new string(br.ReadChars(iFrameSize));
-                        }
-                        else if (IsFrameEquals(frameID, "WOAF"))
-                        {
-                            strAudioFileWebPage = new string(br.ReadChars(iFrameSize));
-                        }
-                        else if (IsFrameEquals(frameID, "WOAR"))
-                        {
-                            strArtistWebPage = new string(br.ReadChars(iFrameSize));
-                        }
-                        else if (IsFrameEquals(frameID, "WOAS"))
-                        {
-                            strAudioSourceWebPage = new string(br.ReadChars(iFrameSize));
-                        }
-                        else if (IsFrameEquals(frameID, "WORS"))
-                        {
-                            strRadioWebPage = new string(br.ReadChars(iFrameSize));
-                        }
-                        else if (IsFrameEquals(frameID, "WPAY"))
-                        {
-                            strPaymentWebPage = new string(br.ReadChars(iFrameSize));
-                        }
-                        else if (IsFrameEquals(frameID, "WPUB"))
-                        {
-                            strPublishersWebPage = new string(br.ReadChars(iFrameSize));
-                        }
-                        else if (IsFrameEquals(frameID, "COMM"))
-                        {
-                            byte encoding = br.ReadByte();
-                            char[] lang = br.ReadChars(3);
-                            BinaryReader brComment;
-                            string desc;
-
-                            switch ((TextEncoding)encoding)
-                            {
-                                case TextEncoding.Latin1:
-                                    brComment = new BinaryReader(fs, System.Text.Encoding.GetEncoding("iso-8859-1"));
-  
-                                    desc = FileUtils.ReadTerminatedString(brComment);
-                                    strComments = new string(brComment.ReadChars(iFrameSize - desc.Length - 4 - 1));
-                                    break;
-
-                                case TextEncoding.UTF16:
-                                case TextEncoding.UTF16BE:
-                                    fs.Seek(iFrameSize - 4, SeekOrigin.Current);    // Skip the string length and encoding + language + padding
-                                    break;
-
-                                case TextEncoding.UTF8:
-                                    brComment = new BinaryReader(fs, System.Text.Encoding.UTF8);
-
-                                    desc = FileUtils.ReadTerminatedString(brComment);
-                                    strComments = System.Text.Encoding.UTF8.GetString(brComment.ReadBytes(iFrameSize - System.Text.Encoding.UTF8.GetByteCount(desc) - 4 - 1));
-                                    break;
-                            }
-                        }
-                        else if (IsFrameEquals(frameID, "APIC"))
-                        {
-                            string coverImage = StringUtils.MakeDir(Path.GetTempPath()) + "cover.jpg";
-
-                            // Album name used as filename
-                            if ((this.Album != string.Empty) && (this.Album != null))
-                                coverImage = StringUtils.MakeDir(Path.GetTempPath()) + string.Format("{0}.jpg",StringUtils.ValidateFilename(this.Album));
-
-
-                            long pictureStart = fs.Position;
-
-                            byte encoding = br.ReadByte();
-
-                            BinaryReader brPicture;
-                            string mimeType;
-                            byte picType;
-                            string desc;
-
-                            switch ((TextEncoding)encoding)
-                            {
-                                case TextEncoding.Latin1:
-                                    brPicture = new BinaryReader(fs, System.Text.Encoding.GetEncoding("iso-8859-1"));
-
-                                    mimeType = FileUtils.ReadTerminatedString(brPicture);
-                                    picType = br.ReadByte();
-                                    desc = FileUtils.ReadTerminatedString(brPicture);
-
-                                    if (mimeType.ToLower().StartsWith("image/"))
-                                        coverImage = Path.ChangeExtension(coverImage, StringUtils.ValidateFilename(mimeType.Substring(6)));
-
-                                    long pictureBytesStart = fs.Position;
-                                    long pictureBytesLength = iFrameSize - (pictureBytesStart - pictureStart);
-
-                                    switch ((PictureType)picType)
-                                    {
-                                        case PictureType.FrontCover:
-                                            imgCover = ReadPicture(br, pictureBytesLength, coverImage);
-                                            break;
-                                        case PictureType.BackCover:
-                                            imgBackCover = ReadPicture(br, pictureBytesLength, coverImage);
-                                            break;
-                                        case PictureType.Leaflet:
-                                            imgLeaflet = ReadPicture(br, pictureBytesLength, coverImage);
-                                            break;
-                                        case PictureType.Media:
-                                            imgMedia = ReadPicture(br, pictureBytesLength, coverImage);
-                                            break;
-                                        case PictureType.Artist:
-                                            imgArtist = ReadPicture(br, pictureBytesLength, coverImage);
-                                            break;
-                                        default:
-                                            fs.Seek(pictureBytesLength, SeekOrigin.Current);
-                                            break;
-                                    }
-                                    break;
-
-                                case TextEncoding.UTF16:
-                                case TextEncoding.UTF16BE:
-                                    fs.Seek(iFrameSize - 1, SeekOrigin.Current);       // Skip the string length and encoding
-                                    break;
-
-                                case TextEncoding.UTF8:
-                                    brPicture = new BinaryReader(fs, System.Text.Encoding.UTF8);
-
-                                    mimeType = FileUtils.ReadTerminatedString(brPicture);
-                                    picType = br.ReadByte();
-                                    desc = FileUtils.ReadTerminatedString(brPicture);
-
-                                    if (mimeType.ToLower().StartsWith("image/"))
-                                        coverImage = Path.ChangeExtension(coverImage, StringUtils.ValidateFilename(mimeType.Substring(6)));
-
-                                    pictureBytesStart = fs.Position;
-                                    pictureBytesLength = iFrameSize - (pictureBytesStart - pictureStart);
-
-                                    switch ((PictureType)picType)
-                                    {
-                                        case PictureType.FrontCover:
-                                            imgCover = ReadPicture(br, pictureBytesLength, coverImage);
-                                            break;
-                                        case PictureType.BackCover:
-                                            imgBackCover = ReadPicture(br, pictureBytesLength, coverImage);
-                                            break;
-                                        case PictureType.Leaflet:
-                                            imgLeaflet = ReadPicture(br, pictureBytesLength, coverImage);
-                                            break;
-                                        case PictureType.Media:
-                                            imgMedia = ReadPicture(br, pictureBytesLength, coverImage);
-                                            break;
-                                        case PictureType.Artist:
-                                            imgArtist = ReadPicture(br, pictureBytesLength, coverImage);
-                                            break;
-                                        default:
-                                            fs.Seek(pictureBytesLength, SeekOrigin.Current);
-                                            break;
-                                    }
-                                    break;
-                            }                            
-                        }
-                        else
-                        {
-                            if (IsFrameEquals(frameID, "\0\0\0\0"))
+                            // A frame can never extend past the end of the file
+                            if ((iFrameSize < 0) || (iFrameSize > fs.Length - fs.Position))
                             {
                                 break;
                             }
-                            //WHERE NOT USING THIS INFO, SO WE SKIP OVER
-                            fs.Seek(iFrameSize, SeekOrigin.Current); // Skip this frame.
+
+                            if (IsFrameEquals(frameID, "TCON"))
+                            {
+                                strGenre = ReadFrameString(fs, iFrameSize - 1);
+                            }
+                            else if (IsFrameEquals(frameID, "TIT2"))
+                            {
+                                strTitle = ReadFrameString(fs, iFrameSize - 1);
+                            }
+                            else if (IsFrameEquals(frameID, "TIT3"))
+                            {
+                                strTitleDescription = ReadFrameString(fs, iFrameSize - 1);
+                            }
+                            else if (IsFrameEquals(frameID, "TALB"))
+                            {
+                                strAlbum = ReadFrameString(fs, iFrameSize - 1);
+                            }
+                            else if (IsFrameEquals(frameID, "TOAL"))
+                            {
+                                strOriginalAlbum = ReadFrameString(fs, iFrameSize - 1);
+                            }
+                            else if (IsFrameEquals(frameID, "TPE1"))
+                            {
+                                strArtist = ReadFrameString(fs, iFrameSize - 1);
+                            }
+                            else if (IsFrameEquals(frameID, "TPE2"))
+                            {
+                                strBand = ReadFrameString(fs, iFrameSize - 1);
+                            }
+                            else if (IsFrameEquals(frameID, "TPE3"))
+                            {
+                                strConductor = ReadFrameString(fs, iFrameSize - 1);
+                            }
+                            else if (IsFrameEquals(frameID, "TPE4"))
+                            {
+                                strRemixedBy = ReadFrameString(fs, iFrameSize - 1);
+                            }
+                            else if (IsFrameEquals(frameID, "TOPE"))
+                            {
+                                strOriginalArtist = ReadFrameString(fs, iFrameSize - 1);
+                            }
+                            else if (IsFrameEquals(frameID, "TEXT"))
+                            {
+                                strLyricist = ReadFrameString(fs, iFrameSize - 1);
+                            }
+                            else if (IsFrameEquals(frameID, "TOLY"))
+                            {
+                                strOriginalLyricist = ReadFrameString(fs, iFrameSize - 1);
+                            }
+                            else if (IsFrameEquals(frameID, "TCOM"))
+                            {
+                                strComposer = ReadFrameString(fs, iFrameSize - 1);
+                            }
+                            else if (IsFrameEquals(frameID, "TENC"))
+                            {
+                                strEncodedBy = ReadFrameString(fs, iFrameSize - 1);
+                            }
+                            else if (IsFrameEquals(frameID, "TRCK"))
+                            {
+                                string strTrackNo = ReadFrameString(fs, iFrameSize - 1);
+                                iTrackNum = Convert.ToInt32(StringUtils.GetFirstInteger(strTrackNo));
+                                if (strTrackNo.IndexOf("/") >= 0)
+                                    iNumTracks = Convert.ToInt32(StringUtils.GetFirstInteger(strTrackNo.Substring(strTrackNo.IndexOf("/") + 1)));
+                            }
+                            else if (IsFrameEquals(frameID, "TPOS"))
+                            {
+                                string strDiscNo = ReadFrameString(fs, iFrameSize - 1);
+                                iDiscNum = Convert.ToInt32(StringUtils.GetFirstInteger(strDiscNo));
+                                if (strDiscNo.IndexOf("/") >= 0)
+                                    iNumDiscs = Convert.ToInt32(StringUtils.GetFirstInteger(strDiscNo.Substring(strDiscNo.IndexOf("/") + 1)));
+                            }
+                            else if (IsFrameEquals(frameID, "WCOM"))
+                            {
+                                strCommercialInfo = new string(br.ReadChars(iFrameSize));
+                            }
+                            else if (IsFrameEquals(frameID, "WCOP"))
+                            {
+                                strCopyrightWebPage = new string(br.ReadChars(iFrameSize));
+                            }
+                            else if (IsFrameEquals(frameID, "WOAF"))
+                            {
+                                strAudioFileWebPage = new string(br.ReadChars(iFrameSize));
+                            }
+                            else if (IsFrameEquals(frameID, "WOAR"))
+                            {
+                                strArtistWebPage = new string(br.ReadChars(iFrameSize));
+                            }
+                            else if (IsFrameEquals(frameID, "WOAS"))
+                            {
+                                strAudioSourceWebPage = new string(br.ReadChars(iFrameSize));
+                            }
+                            else if (IsFrameEquals(frameID, "WORS"))
+                            {
+                                strRadioWebPage = new string(br.ReadChars(iFrameSize));
+                            }
+                            else if (IsFrameEquals(frameID, "WPAY"))
+                            {
+                                strPaymentWebPage = new string(br.ReadChars(iFrameSize));
+                            }
+                            else if (IsFrameEquals(frameID, "WPUB"))
+                            {
+                                strPublishersWebPage = new string(br.ReadChars(iFrameSize));
+                            }
+                            else if (IsFrameEquals(frameID, "COMM"))
+                            {
+                                byte encoding = br.ReadByte();
+                                char[] lang = br.ReadChars(3);
+                                BinaryReader brComment;
+                                string desc;
+
+                                switch ((TextEncoding)encoding)
+                                {
+                                    case TextEncoding.Latin1:
+                                        brComment = new BinaryReader(fs, System.Text.Encoding.GetEncoding("iso-8859-1"));
+  
+                                        desc = FileUtils.ReadTerminatedString(brComment);
+                                        strComments = new string(brComment.ReadChars(iFrameSize - desc.Length - 4 - 1));
+                                        break;
+
+                                    case TextEncoding.UTF16:
+                                    case TextEncoding.UTF16BE:
+                                        fs.Seek(iFrameSize - 4, SeekOrigin.Current);    // Skip the string length and encoding + language + padding
+                                        break;
+
+                                    case TextEncoding.UTF8:
+                                        brComment = new BinaryReader(fs, System.Text.Encoding.UTF8);
+
+                                        desc = FileUtils.ReadTerminatedString(brComment);
+                                        strComments = System.Text.Encoding.UTF8.GetString(brComment.ReadBytes(iFrameSize - System.Text.Encoding.UTF8.GetByteCount(desc) - 4 - 1));
+                                        break;
+                                }
+                            }
+                            else if (IsFrameEquals(frameID, "APIC"))
+                            {
+                                string coverImage = StringUtils.MakeDir(Path.GetTempPath()) + "cover.jpg";
+
+                                // Album name used as filename
+                                if ((this.Album != string.Empty) && (this.Album != null))
+                                    coverImage = StringUtils.MakeDir(Path.GetTempPath()) + string.Format("{0}.jpg",StringUtils.ValidateFilename(this.Album));
+
+
+                                long pictureStart = fs.Position;
+
+                                byte encoding = br.ReadByte();
+
+                                BinaryReader brPicture;
+                                string mimeType;
+                                byte picType;
+                                string desc;
+
+                                switch ((TextEncoding)encoding)
+                                {
+                                    case TextEncoding.Latin1:
+                                        brPicture = new BinaryReader(fs, System.Text.Encoding.GetEncoding("iso-8859-1"));
+
+                                        mimeType = FileUtils.ReadTerminatedString(brPicture);
+                                        picType = br.ReadByte();
+                                        desc = FileUtils.ReadTerminatedString(brPicture);
+
+                                        if (mimeType.ToLower().StartsWith("image/"))
+                                            coverImage = Path.ChangeExtension(coverImage, StringUtils.ValidateFilename(mimeType.Substring(6)));
+
+                                        long pictureBytesStart = fs.Position;
+                                        long pictureBytesLength = iFrameSize - (pictureBytesStart - pictureStart);
+
+                                        switch ((PictureType)picType)
+                                        {
+                                            case PictureType.FrontCover:
+                                                imgCover = ReadPicture(br, pictureBytesLength, coverImage);
+                                                break;
+                                            case PictureType.BackCover:
+                                                imgBackCover = ReadPicture(br, pictureBytesLength, coverImage);
+                                                break;
+                                            case PictureType.Leaflet:
+                                                imgLeaflet = ReadPicture(br, pictureBytesLength, coverImage);
+                                                break;
+                                            case PictureType.Media:
+                                                imgMedia = ReadPicture(br, pictureBytesLength, coverImage);
+                                                break;
+                                            case PictureType.Artist:
+                                                imgArtist = ReadPicture(br, pictureBytesLength, coverImage);
+                                                break;
+                                            default:
+                                                fs.Seek(pictureBytesLength, SeekOrigin.Current);
+                                                break;
+                                        }
+                                        break;
+
+                                    case TextEncoding.UTF16:
+                                    case TextEncoding.UTF16BE:
+                                        fs.Seek(iFrameSize - 1, SeekOrigin.Current);       // Skip the string length and encoding
+                                        break;
+
+                                    case TextEncoding.UTF8:
+                                        brPicture = new BinaryReader(fs, System.Text.Encoding.UTF8);
+
+                                        mimeType = FileUtils.ReadTerminatedString(brPicture);
+                                        picType = br.ReadByte();
+                                        desc = FileUtils.ReadTerminatedString(brPicture);
+
+                                        if (mimeType.ToLower().StartsWith("image/"))
+                                            coverImage = Path.ChangeExtension(coverImage, StringUtils.ValidateFilename(mimeType.Substring(6)));
+
+                                        pictureBytesStart = fs.Position;
+                                        pictureBytesLength = iFrameSize - (pictureBytesStart - pictureStart);
+
+                                        switch ((PictureType)picType)
+                                        {
+                                            case PictureType.FrontCover:
+                                                imgCover = ReadPicture(br, pictureBytesLength, coverImage);
+                                                break;
+                                            case PictureType.BackCover:
+                                                imgBackCover = ReadPicture(br, pictureBytesLength, coverImage);
+                                                break;
+                                            case PictureType.Leaflet:
+                                                imgLeaflet = ReadPicture(br, pictureBytesLength, coverImage);
+                                                break;
+                                            case PictureType.Media:
+                                                imgMedia = ReadPicture(br, pictureBytesLength, coverImage);
+                                                break;
+                                            case PictureType.Artist:
+                                                imgArtist = ReadPicture(br, pictureBytesLength, coverImage);
+                                                break;
+                                            default:
+                                                fs.Seek(pictureBytesLength, SeekOrigin.Current);
+                                                break;
+                                        }
+                                        break;
+                                }                            
+                            }
+                            else
+                            {
+                                if (IsFrameEquals(frameID, "\0\0\0\0"))
+                                {
+                                    break;
+                                }
+                                //WHERE NOT USING THIS INFO, SO WE SKIP OVER
+                                fs.Seek(iFrameSize, SeekOrigin.Current); // Skip this frame.
+                            }
                         }
-                    }
-                    catch (EndOfStreamException)
-                    {
-                        break;
-                    }
-                    catch
-                    {
+                        catch (EndOfStreamException)
+                        {
+                            break;
+                        }
+                        catch
+                        {
+                        }
                     }
                 }
             }
-            // Done with the tag.
-            br.Close();
-            fs.Close(); // File is closed. unlocked.
+            finally
+            {
+                // Done with the tag.
+                br.Close();
+                fs.Close(); // File is closed. unlocked.
+            }
         }
 
         protected static bool IsFrameEquals(char[] cFrameID, string strFrameID)

@@ -40,187 +40,192 @@ namespace Tagging
             // (© is 0xA9); tag texts are UTF-8 and are decoded from their bytes.
             BinaryReader r = new BinaryReader(fs, Encoding.GetEncoding("iso-8859-1"));
 
-            while (fs.Position < fs.Length)
+            try
             {
-                try
+                while (fs.Position < fs.Length)
                 {
-                    // Atom size counts its own 8-byte header. The tag is left unswapped, so the
-                    // hex constants below are the names in reversed byte order.
-                    UInt64 atomLen = FileUtils.SwapUInt32(r.ReadUInt32());
-                    UInt32 atomTag = r.ReadUInt32();
-
-                    // A size of 1 means a 64-bit extended size follows; its 8 bytes are taken off,
-                    // so the size counts an 8-byte header like the others.
-                    if (atomLen == 1)
-                        atomLen = (UInt64)FileUtils.SwapInt64(r.ReadInt64()) - 8;
-
-                    // A size of 0 means the atom runs to end of file; parsing stops there.
-                    if (atomLen == 0)
-                        break;
-
-                    switch (atomTag)
+                    try
                     {
-                        case 0x70797466: //ftyp
-                            uint majorBrand = r.ReadUInt32();
-                            uint minorVersion = r.ReadUInt32();
+                        // Atom size counts its own 8-byte header. The tag is left unswapped, so the
+                        // hex constants below are the names in reversed byte order.
+                        UInt64 atomLen = FileUtils.SwapUInt32(r.ReadUInt32());
+                        UInt32 atomTag = r.ReadUInt32();
 
-                            // 16 bytes are header, brand and version; the rest are 4-byte brands,
-                            // e.g. size 32 gives 4 brands.
-                            for (int i = 0; i < ((int)atomLen - 16) / 4; i++)
-                            {
-                                uint compatibleBrand = r.ReadUInt32();
-                            }
+                        // A size of 1 means a 64-bit extended size follows; its 8 bytes are taken off,
+                        // so the size counts an 8-byte header like the others.
+                        if (atomLen == 1)
+                            atomLen = (UInt64)FileUtils.SwapInt64(r.ReadInt64()) - 8;
+
+                        // A size of 0 means the atom runs to end of file; parsing stops there.
+                        if (atomLen == 0)
                             break;
-                        // moov is a container: only its header is consumed, so the next pass reads
-                        // its first child.
-                        case 0x766F6F6D: //moov
-                            break;
-                        case 0x61746475: //udta
-                            uint metaAtomLen = FileUtils.SwapUInt32(r.ReadUInt32());
-                            uint metaAtomTag = r.ReadUInt32();
-                            uint metaAtomVerFlags = r.ReadUInt32();
 
-                            uint hdlrAtomLen = FileUtils.SwapUInt32(r.ReadUInt32());
-                            uint hdlrAtomTag = r.ReadUInt32();
+                        switch (atomTag)
+                        {
+                            case 0x70797466: //ftyp
+                                uint majorBrand = r.ReadUInt32();
+                                uint minorVersion = r.ReadUInt32();
 
-                            // Skips the rest of the handler atom after its 8-byte header.
-                            fs.Seek((long)(hdlrAtomLen - 8), SeekOrigin.Current);
-
-                            // ilst header; its items follow
-                            uint skip = FileUtils.SwapUInt32(r.ReadUInt32());
-                            uint skip2 = r.ReadUInt32();
-
-                            // Byte position within udta of the first item: 28 fixed header bytes
-                            // plus the handler atom length.
-                            uint offset = hdlrAtomLen + 28;
-
-                            // Each item is read as holding exactly one data atom.
-                            while (offset < atomLen)
-                            {
-                                uint ilstAtomLen = FileUtils.SwapUInt32(r.ReadUInt32());
-                                string ilstAtomTag = new string(r.ReadChars(4));
-
-                                uint dataAtomLen = FileUtils.SwapUInt32(r.ReadUInt32());
-                                uint dataAtomTag = r.ReadUInt32();
-                                byte typeInd = r.ReadByte();
-                                byte[] wellKnownType = r.ReadBytes(3);
-                                uint reserved = r.ReadUInt32();
-
-                                // Advanced before the payload is read, so every case below must
-                                // consume exactly the payload length or the stream drifts.
-                                offset += ilstAtomLen;
-
-                                switch (ilstAtomTag.ToLower())
+                                // 16 bytes are header, brand and version; the rest are 4-byte brands,
+                                // e.g. size 32 gives 4 brands.
+                                for (int i = 0; i < ((int)atomLen - 16) / 4; i++)
                                 {
-                                    case "©alb":
-                                        strAlbum = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
-                                        break;
-                                    case "©art":
-                                        strArtist = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
-                                        break;
-                                    case "aart":
-                                        strAlbumArtist = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
-                                        break;
-                                    case "©cmt":
-                                        strComments = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
-                                        break;
-                                    case "©day":
-                                        // The year leads a date such as "2004-05-01".
-                                        Int32.TryParse(MyUtils.StringUtils.GetFirstInteger(Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)))), out iYear);
-                                        break;
-                                    case "©nam":
-                                        strTitle = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
-                                        break;
-                                    case "©gen":
-                                        strGenre = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
-                                        break;
-                                    case "trkn": //Track $x of $y, as 16 bit numbers after 2 empty bytes
-                                        iTrackNum = (int)FileUtils.SwapUInt32(r.ReadUInt32());
-                                        iNumTracks = FileUtils.SwapUInt16(r.ReadUInt16());
-                                        fs.Seek(dataAtomLen - 16 - 6, SeekOrigin.Current);
-                                        break;
-                                    case "disk": //Disk $x of $y
-                                        iDiscNum = (int)FileUtils.SwapUInt32(r.ReadUInt32());
-                                        iNumDiscs = FileUtils.SwapUInt16(r.ReadUInt16());
-                                        fs.Seek(dataAtomLen - 16 - 6, SeekOrigin.Current);
-                                        break;
-                                    case "©wrt":
-                                        strComposer = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
-                                        break;
-                                    case "©too":
-                                        strEncodedBy = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
-                                        break;
-                                    case "tmpo":
-                                        iBPM = FileUtils.SwapUInt16(r.ReadUInt16());
-                                        break;
-                                    case "cprt":
-                                        strCopyright = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
-                                        break;
-                                    case "desc":
-                                        strDescription = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
-                                        break;
-                                    case "©lyr":
-                                        strLyrics = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
-                                        break;
-                                    case "covr":
-                                        int coverLen = GetPayloadLength(fs, dataAtomLen);
-                                        byte[] data = new byte[coverLen];
-                                        r.Read(data, 0, coverLen);
-
-                                        // Cover art goes to the temp folder, named after the album
-                                        // when one was read earlier, otherwise "cover.jpg".
-                                        string strCoverPath = MyUtils.StringUtils.MakeDir(System.IO.Path.GetTempPath()) + "cover.jpg";
-                                        if (Album != string.Empty && Album != null)
-                                            strCoverPath = MyUtils.StringUtils.MakeDir(System.IO.Path.GetTempPath()) + string.Format("{0}.jpg", MyUtils.StringUtils.ValidateFilename(Album));
-
-                                        FileStream fsCover = null;
-                                        BinaryWriter w = null;
-                                        try
-                                        {
-                                            fsCover = File.Create(strCoverPath);
-                                            w = new BinaryWriter(fsCover);
-                                            w.Write(data);
-                                        }
-                                        catch { break; }
-                                        finally
-                                        {
-                                            if (w != null) w.Close();
-                                            if (fsCover != null) fsCover.Close();
-                                        }
-
-                                        // Image.FromFile keeps the file locked while the Image is
-                                        // alive, so a later load writing the same name fails its
-                                        // write and leaves the cover unset.
-                                        imgCover = Image.FromFile(strCoverPath);
-                                        break;
-                                    case "----":
-                                        // Freeform items are skipped by the outer item length,
-                                        // minus the 24 header bytes already read.
-                                        fs.Seek((int)(ilstAtomLen - 24), SeekOrigin.Current);
-                                        break;
-                                    default:
-                                        fs.Seek(GetPayloadLength(fs, dataAtomLen), SeekOrigin.Current);
-                                        break;
+                                    uint compatibleBrand = r.ReadUInt32();
                                 }
-                            }
-                            break;
-                        default:
-                            fs.Seek((long)atomLen - 8, SeekOrigin.Current);
-                            break;
+                                break;
+                            // moov is a container: only its header is consumed, so the next pass reads
+                            // its first child.
+                            case 0x766F6F6D: //moov
+                                break;
+                            case 0x61746475: //udta
+                                uint metaAtomLen = FileUtils.SwapUInt32(r.ReadUInt32());
+                                uint metaAtomTag = r.ReadUInt32();
+                                uint metaAtomVerFlags = r.ReadUInt32();
+
+                                uint hdlrAtomLen = FileUtils.SwapUInt32(r.ReadUInt32());
+                                uint hdlrAtomTag = r.ReadUInt32();
+
+                                // Skips the rest of the handler atom after its 8-byte header.
+                                fs.Seek((long)(hdlrAtomLen - 8), SeekOrigin.Current);
+
+                                // ilst header; its items follow
+                                uint skip = FileUtils.SwapUInt32(r.ReadUInt32());
+                                uint skip2 = r.ReadUInt32();
+
+                                // Byte position within udta of the first item: 28 fixed header bytes
+                                // plus the handler atom length.
+                                uint offset = hdlrAtomLen + 28;
+
+                                // Each item is read as holding exactly one data atom.
+                                while (offset < atomLen)
+                                {
+                                    uint ilstAtomLen = FileUtils.SwapUInt32(r.ReadUInt32());
+                                    string ilstAtomTag = new string(r.ReadChars(4));
+
+                                    uint dataAtomLen = FileUtils.SwapUInt32(r.ReadUInt32());
+                                    uint dataAtomTag = r.ReadUInt32();
+                                    byte typeInd = r.ReadByte();
+                                    byte[] wellKnownType = r.ReadBytes(3);
+                                    uint reserved = r.ReadUInt32();
+
+                                    // Advanced before the payload is read, so every case below must
+                                    // consume exactly the payload length or the stream drifts.
+                                    offset += ilstAtomLen;
+
+                                    switch (ilstAtomTag.ToLower())
+                                    {
+                                        case "©alb":
+                                            strAlbum = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
+                                            break;
+                                        case "©art":
+                                            strArtist = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
+                                            break;
+                                        case "aart":
+                                            strAlbumArtist = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
+                                            break;
+                                        case "©cmt":
+                                            strComments = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
+                                            break;
+                                        case "©day":
+                                            // The year leads a date such as "2004-05-01".
+                                            Int32.TryParse(MyUtils.StringUtils.GetFirstInteger(Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)))), out iYear);
+                                            break;
+                                        case "©nam":
+                                            strTitle = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
+                                            break;
+                                        case "©gen":
+                                            strGenre = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
+                                            break;
+                                        case "trkn": //Track $x of $y, as 16 bit numbers after 2 empty bytes
+                                            iTrackNum = (int)FileUtils.SwapUInt32(r.ReadUInt32());
+                                            iNumTracks = FileUtils.SwapUInt16(r.ReadUInt16());
+                                            fs.Seek(dataAtomLen - 16 - 6, SeekOrigin.Current);
+                                            break;
+                                        case "disk": //Disk $x of $y
+                                            iDiscNum = (int)FileUtils.SwapUInt32(r.ReadUInt32());
+                                            iNumDiscs = FileUtils.SwapUInt16(r.ReadUInt16());
+                                            fs.Seek(dataAtomLen - 16 - 6, SeekOrigin.Current);
+                                            break;
+                                        case "©wrt":
+                                            strComposer = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
+                                            break;
+                                        case "©too":
+                                            strEncodedBy = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
+                                            break;
+                                        case "tmpo":
+                                            iBPM = FileUtils.SwapUInt16(r.ReadUInt16());
+                                            break;
+                                        case "cprt":
+                                            strCopyright = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
+                                            break;
+                                        case "desc":
+                                            strDescription = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
+                                            break;
+                                        case "©lyr":
+                                            strLyrics = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
+                                            break;
+                                        case "covr":
+                                            int coverLen = GetPayloadLength(fs, dataAtomLen);
+                                            byte[] data = new byte[coverLen];
+                                            r.Read(data, 0, coverLen);
+
+                                            // Cover art goes to the temp folder, named after the album
+                                            // when one was read earlier, otherwise "cover.jpg".
+                                            string strCoverPath = MyUtils.StringUtils.MakeDir(System.IO.Path.GetTempPath()) + "cover.jpg";
+                                            if (Album != string.Empty && Album != null)
+                                                strCoverPath = MyUtils.StringUtils.MakeDir(System.IO.Path.GetTempPath()) + string.Format("{0}.jpg", MyUtils.StringUtils.ValidateFilename(Album));
+
+                                            FileStream fsCover = null;
+                                            BinaryWriter w = null;
+                                            try
+                                            {
+                                                fsCover = File.Create(strCoverPath);
+                                                w = new BinaryWriter(fsCover);
+                                                w.Write(data);
+                                            }
+                                            catch { break; }
+                                            finally
+                                            {
+                                                if (w != null) w.Close();
+                                                if (fsCover != null) fsCover.Close();
+                                            }
+
+                                            // Image.FromFile keeps the file locked while the Image is
+                                            // alive, so a later load writing the same name fails its
+                                            // write and leaves the cover unset.
+                                            imgCover = Image.FromFile(strCoverPath);
+                                            break;
+                                        case "----":
+                                            // Freeform items are skipped by the outer item length,
+                                            // minus the 24 header bytes already read.
+                                            fs.Seek((int)(ilstAtomLen - 24), SeekOrigin.Current);
+                                            break;
+                                        default:
+                                            fs.Seek(GetPayloadLength(fs, dataAtomLen), SeekOrigin.Current);
+                                            break;
+                                    }
+                                }
+                                break;
+                            default:
+                                fs.Seek((long)atomLen - 8, SeekOrigin.Current);
+                                break;
+                        }
+                    }
+                    catch (EndOfStreamException)
+                    {
+                        break;
+                    }
+                    catch (IOException)
+                    {
+                        break;
                     }
                 }
-                catch (EndOfStreamException)
-                {
-                    break;
-                }
-                catch (IOException)
-                {
-                    break;
-                }
             }
-            
-            r.Close();
-            fs.Close();
+            finally
+            {
+                r.Close();
+                fs.Close();
+            }
         }
 
         /// <summary>
