@@ -145,7 +145,7 @@ Public Class RadioClient
         m_playlist.Init()
         ' Success means the new playlist still has content after Init. An empty fetch returns
         ' False but leaves the playlist object in place.
-        Return Not m_playlist.isOutOfContent
+        Return Not m_playlist.IsOutOfContent
     End Function
 
     ''' <summary>
@@ -157,10 +157,10 @@ Public Class RadioClient
         ' Precondition: FetchPlaylist or NextTrack must have run, since m_playlist is read here
         ' before anything could create it. If no track is current and tracks exist, one step
         ' forward makes a current track.
-        If m_playlist.currentTrack Is Nothing And m_playlist.GetTrackList.Count > 0 Then Me.NextTrack()
-        If m_playlist.currentTrack Is Nothing Then Return Nothing
+        If m_playlist.CurrentTrack Is Nothing And m_playlist.GetTrackList.Count > 0 Then Me.NextTrack()
+        If m_playlist.CurrentTrack Is Nothing Then Return Nothing
 
-        Dim loc As Uri = m_playlist.currentTrack.DefaultStreamLocation
+        Dim loc As Uri = m_playlist.CurrentTrack.DefaultStreamLocation
         Dim req As HttpWebRequest = HttpWebRequest.CreateDefault(loc)
         ' The stream request carries the session as a cookie, built from the hex form of the API
         ' 1.0 session id.
@@ -194,7 +194,7 @@ Public Class RadioClient
         ' A playlist is fetched lazily on first use. The object exists even when the fetch found
         ' no content, so nextTrack is still called on it.
         If m_playlist Is Nothing Then FetchPlaylist()
-        Return m_playlist.nextTrack
+        Return m_playlist.NextTrack
     End Function
 
 
@@ -438,7 +438,7 @@ Public Class RadioClient20
     ''' <remarks></remarks>
     Function NextTrack() As LastFmLib.API20.Types.PlaylistTrack
         If m_playlist Is Nothing Then FetchPlaylist()
-        Return m_playlist.nextTrack
+        Return m_playlist.NextTrack
     End Function
 
     ''' <summary>
