@@ -33,9 +33,9 @@ Namespace General.LastFmMethods
 			m_session = Settings20.CurrentSession
 		End Sub
 
-        Protected Sub SetVariablesForRequest(ByRef [request] As Base.BaseRequest)
-            [request].AuthData = AuthData
-            [request].Session = Session
+        Protected Sub SetVariablesForRequest(ByRef request As Base.BaseRequest)
+            request.AuthData = AuthData
+            request.Session = Session
         End Sub
     End Class
 End Namespace
