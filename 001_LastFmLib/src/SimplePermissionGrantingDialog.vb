@@ -150,7 +150,7 @@ Public Class SimplePermissionGrantingDialog
 
     Private Sub DisableCloseX()
         ' Greys out Close in the window's system menu, which also disables the title-bar X.
-        EnableMenuItem(GetSystemMenu(Me.Handle, 0), SC_CLOSE, MF_GRAYED Or MF_GRAYED)
+        EnableMenuItem(GetSystemMenu(Me.Handle, 0), SC_CLOSE, MF_GRAYED)
 
 
     End Sub
