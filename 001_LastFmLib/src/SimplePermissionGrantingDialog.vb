@@ -79,17 +79,17 @@ Public Class SimplePermissionGrantingDialog
         ' Disables OK as well, so after a restart the user must grant access again before closing
         ' with OK.
         ResetButtons()
-        Dim l As Uri = API20.Types.AuthToken.GetPermissionGrantingUrl(m_authToken, m_authdata)
+        Dim url As Uri = API20.Types.AuthToken.GetPermissionGrantingUrl(m_authToken, m_authdata)
         ' A new token is only fetched when none is held; later restarts reuse the stored token and
         ' its link.
-        If l Is Nothing AndAlso m_authToken Is Nothing Then
+        If url Is Nothing AndAlso m_authToken Is Nothing Then
             Dim gettoken As New API20.Auth.AuthGetToken
             gettoken.AuthData = m_authdata
             txtLink.Text = "Getting authentication token..."
             gettoken.Start()
             If gettoken.Succeeded Then
                 m_authToken = gettoken.Result
-                l = API20.Types.AuthToken.GetPermissionGrantingUrl(m_authToken, m_authdata)
+                url = API20.Types.AuthToken.GetPermissionGrantingUrl(m_authToken, m_authdata)
             Else
                 MsgBox("Failed to retreive an authentication token. Please check your internet connection or try again later!", MsgBoxStyle.Exclamation, "Authentication failed")
             End If
@@ -97,8 +97,8 @@ Public Class SimplePermissionGrantingDialog
         End If
         ' On a failed token fetch the link stays empty and Copy and the grant button stay
         ' disabled, though the button still reads Restart.
-        If Not l Is Nothing Then
-            txtLink.Text = l.ToString
+        If Not url Is Nothing Then
+            txtLink.Text = url.ToString
             cmdClipboard.Enabled = True
             cmdAccessGranted.Enabled = True
         End If
