@@ -138,7 +138,6 @@ namespace MyMediaPlayer.Net
 		private void findSongToolStripMenuItem_Click(object sender, EventArgs e)
 		{
 			string sFilter;
-			ListViewItem lviItem;
 			
 			// Search works on whichever view is in the Now Playing tab. Every matching item is
 			// selected and every other item is deselected, so a search replaces the selection. The
@@ -149,10 +148,8 @@ namespace MyMediaPlayer.Net
 				{
 					sFilter = string.Format("*{0}*", this.frmFindSong.Filter);
 					
-					foreach (ListViewItem lviTemp in this.lstNowPlaying.Items)
+					foreach (ListViewItem lviItem in this.lstNowPlaying.Items)
 					{
-						lviItem = (ListViewItem)lviTemp;
-						
 						if (lviItem.SubItems[0].Text.Match(sFilter, true) == true)
 						{
 							lviItem.Selected = true;
@@ -175,10 +172,8 @@ namespace MyMediaPlayer.Net
 					// holding a match gets focus in turn.
 					foreach (ctlAlbumItem ctlAlbumItemTemp in this.fpnlAlbumView.Controls)
 					{
-						foreach (ListViewItem lviTemp in ctlAlbumItemTemp.Tracks)
+						foreach (ListViewItem lviItem in ctlAlbumItemTemp.Tracks)
 						{
-							lviItem = (ListViewItem)lviTemp;
-						
 							if (lviItem.SubItems[0].Text.Match(sFilter, true) == true)
 							{
 								lviItem.Selected = true;
@@ -244,7 +239,6 @@ namespace MyMediaPlayer.Net
 			if (this.dlgCopyToFolder.ShowDialog() == DialogResult.OK)
 			{
 				List<string> slistFilenames;
-				ListViewItem lviItem;
 				frmCopyFiles frmCopyFilesTemp;
 	
 				if (this.tabNowPlaying.Control == this.lstNowPlaying)
@@ -253,10 +247,8 @@ namespace MyMediaPlayer.Net
 					{
 						slistFilenames = new List<string>();
 						
-						foreach (ListViewItem lviTemp in this.lstNowPlaying.SelectedItems)
+						foreach (ListViewItem lviItem in this.lstNowPlaying.SelectedItems)
 						{
-							lviItem = (ListViewItem)lviTemp;
-						
 							slistFilenames.Add(lviItem.SubItems[4].Text);
 						}
 						
@@ -285,10 +277,8 @@ namespace MyMediaPlayer.Net
 						{
 							slistFilenames = new List<string>();
 							
-							foreach (ListViewItem lviTemp in ctlAlbumItemFocused.SelectedTracks)
+							foreach (ListViewItem lviItem in ctlAlbumItemFocused.SelectedTracks)
 							{
-								lviItem = (ListViewItem)lviTemp;
-							
 								slistFilenames.Add(lviItem.SubItems[4].Text);
 							}
 							
@@ -304,7 +294,6 @@ namespace MyMediaPlayer.Net
 			if (this.dlgCopyToFolder.ShowDialog() == DialogResult.OK)
 			{
 				List<string> slistFilenames;
-				ListViewItem lviItem;
 				frmMoveFiles frmMoveFilesTemp;
 				
 				if (this.tabNowPlaying.Control == this.lstNowPlaying)
@@ -313,10 +302,8 @@ namespace MyMediaPlayer.Net
 					{
 						slistFilenames = new List<string>();
 						
-						foreach (ListViewItem lviTemp in this.lstNowPlaying.SelectedItems)
+						foreach (ListViewItem lviItem in this.lstNowPlaying.SelectedItems)
 						{
-							lviItem = (ListViewItem)lviTemp;
-						
 							slistFilenames.Add(lviItem.SubItems[4].Text);
 						}
 						
@@ -345,10 +332,8 @@ namespace MyMediaPlayer.Net
 						{
 							slistFilenames = new List<string>();
 							
-							foreach (ListViewItem lviTemp in ctlAlbumItemFocused.SelectedTracks)
+							foreach (ListViewItem lviItem in ctlAlbumItemFocused.SelectedTracks)
 							{
-								lviItem = (ListViewItem)lviTemp;
-							
 								slistFilenames.Add(lviItem.SubItems[4].Text);
 							}
 							
@@ -393,7 +378,6 @@ namespace MyMediaPlayer.Net
 		{
 			frmAudioProperties frmAudioPropertiesTemp;
 			List<string> slistFilenames;
-			ListViewItem lviItem;
 			
 			if (this.tabNowPlaying.Control == this.lstNowPlaying)
 			{
@@ -408,10 +392,8 @@ namespace MyMediaPlayer.Net
 				{
 					slistFilenames = new List<string>();
 					
-					foreach (ListViewItem lviTemp in this.lstNowPlaying.SelectedItems)
+					foreach (ListViewItem lviItem in this.lstNowPlaying.SelectedItems)
 					{
-						lviItem = (ListViewItem)lviTemp;
-						
 						slistFilenames.Add(lviItem.SubItems[4].Text);
 					}
 					
@@ -424,10 +406,8 @@ namespace MyMediaPlayer.Net
 					{
 						slistFilenames = new List<string>();
 						
-						foreach (ListViewItem lviTemp in this.lstNowPlaying.Items)
+						foreach (ListViewItem lviItem in this.lstNowPlaying.Items)
 						{
-							lviItem = (ListViewItem)lviTemp;
-						
 							slistFilenames.Add(lviItem.SubItems[4].Text);
 						}
 						
@@ -462,10 +442,8 @@ namespace MyMediaPlayer.Net
 					{
 						slistFilenames = new List<string>();
 						
-						foreach (ListViewItem lviTemp in ctlAlbumItemFocused.SelectedTracks)
+						foreach (ListViewItem lviItem in ctlAlbumItemFocused.SelectedTracks)
 						{
-							lviItem = (ListViewItem)lviTemp;
-							
 							slistFilenames.Add(lviItem.SubItems[4].Text);
 						}
 						
@@ -481,10 +459,8 @@ namespace MyMediaPlayer.Net
 						
 						foreach (ctlAlbumItem ctlTemp in this.fpnlAlbumView.Controls)
 						{
-							foreach (ListViewItem lviTemp in ctlTemp.Tracks)
+							foreach (ListViewItem lviItem in ctlTemp.Tracks)
 							{
-								lviItem = (ListViewItem)lviTemp;
-							
 								slistFilenames.Add(lviItem.SubItems[4].Text);
 							}
 						}
