@@ -77,7 +77,7 @@ namespace MyMediaPlayer.Net
         private void wcDownloader_DownloadFileCompleted(object sender, AsyncCompletedEventArgs e)
         {
             if (downloadFinished != null)
-                downloadFinished(this, new AsyncCompletedEventArgs(e.Error, e.Cancelled, (string)e.UserState));
+                downloadFinished(this, new AsyncCompletedEventArgs(e.Error, e.Cancelled, e.UserState));
         }
     }
 }

@@ -730,7 +730,7 @@ namespace MyMediaPlayer.Net
 				// lookup below throws.
 				iCurrentNowPlayingIndexPlaying = nowPlayingCount;
 
-				PlayFile((string)lstNowPlaying.Items[iCurrentNowPlayingIndexPlaying].SubItems[4].Text);
+				PlayFile(lstNowPlaying.Items[iCurrentNowPlayingIndexPlaying].SubItems[4].Text);
 				SelectTrack(iCurrentNowPlayingIndexPlaying);
 			}
 		}
@@ -870,7 +870,7 @@ namespace MyMediaPlayer.Net
 					{
 						this.lastFM.SubmitTrack(this.lstNowPlaying.Items[this.iCurrentNowPlayingIndexPlaying].SubItems[1].Text,
 												this.lstNowPlaying.Items[this.iCurrentNowPlayingIndexPlaying].SubItems[0].Text,
-						                        (int)((string)this.lstNowPlaying.Items[this.iCurrentNowPlayingIndexPlaying].SubItems[2].Text).GetFromSmallTimeFormat(),
+						                        (int)this.lstNowPlaying.Items[this.iCurrentNowPlayingIndexPlaying].SubItems[2].Text.GetFromSmallTimeFormat(),
 						                        this.lstNowPlaying.Items[this.iCurrentNowPlayingIndexPlaying].SubItems[3].Text, 0);
 					}
 					
