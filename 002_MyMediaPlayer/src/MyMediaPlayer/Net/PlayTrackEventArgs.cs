@@ -1,7 +1,7 @@
 namespace MyMediaPlayer.Net
 {
     /// <summary>
-    /// Arguments for the PlayTrackEvent event
+    /// Arguments for the PlayTrack event
     /// </summary>
     public class PlayTrackEventArgs
     {
@@ -25,7 +25,7 @@ namespace MyMediaPlayer.Net
     }
 
     /// <summary>
-    /// Arguments for the ShowFileContextMenu event
+    /// Arguments for the FileContextMenuChanged event
     /// </summary>
     public class FileContextMenuChangedEventArgs
     {
