@@ -16,24 +16,24 @@ namespace Playlists
 
         public override void Load(string Filename)
         {
-            using (StreamReader w = File.OpenText(Filename))
+            using (StreamReader sr = File.OpenText(Filename))
             {
                 // A file without this header loads no items and raises no error.
-                if (w.ReadLine() == "MPCPLAYLIST")
+                if (sr.ReadLine() == "MPCPLAYLIST")
                 {
-                    string s4;
-                    while ((s4 = w.ReadLine()) != null)
+                    string strLine;
+                    while ((strLine = sr.ReadLine()) != null)
                     {
                         // not sure if I'll need the other data
                         // the path, the third field, may hold commas itself
-                        string[] info1 = s4.Split(new char[] { ',' }, 3);
+                        string[] aryFields = strLine.Split(new char[] { ',' }, 3);
 
                         string newerpath = "";
                         // we need to grab the new path
-                        if (info1.Length == 3 && info1[1].ToLower() == "filename")
+                        if (aryFields.Length == 3 && aryFields[1].ToLower() == "filename")
                         {
                             // relative path breaks the implementation
-                            newerpath = info1[2];
+                            newerpath = aryFields[2];
 
                             // The path is added as written, so a relative path written by Save is
                             // not resolved against the playlist's folder here.
