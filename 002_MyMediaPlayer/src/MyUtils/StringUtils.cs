@@ -1053,23 +1053,23 @@ namespace MyUtils
         {
             long lNumSecs = 0;
 
-            int info1, info2, info3;
+            int iHours, iMins, iSecs;
             if (strTime.IndexOf(":") < 0)
             {
                 lNumSecs = Convert.ToInt64(strTime);
             }
             else if (strTime.Length > 5)
             {
-                info1 = Convert.ToInt32(strTime.Substring(0, strTime.IndexOf(":")));
-                info2 = Convert.ToInt32(strTime.Substring(strTime.IndexOf(":") + 1, 2));
-                info3 = Convert.ToInt32(strTime.Substring(strTime.Length - 2, 2));
-                lNumSecs = info1 * StringUtils.kNumSecsPerHour + info2 * StringUtils.kNumSecsPerMin + info3;
+                iHours = Convert.ToInt32(strTime.Substring(0, strTime.IndexOf(":")));
+                iMins = Convert.ToInt32(strTime.Substring(strTime.IndexOf(":") + 1, 2));
+                iSecs = Convert.ToInt32(strTime.Substring(strTime.Length - 2, 2));
+                lNumSecs = iHours * StringUtils.kNumSecsPerHour + iMins * StringUtils.kNumSecsPerMin + iSecs;
             }
             else
             {
-                info2 = Convert.ToInt32(strTime.Substring(0, 2));
-                info3 = Convert.ToInt32(strTime.Substring(strTime.Length - 2, 2));
-                lNumSecs = info2 * StringUtils.kNumSecsPerMin + info3;
+                iMins = Convert.ToInt32(strTime.Substring(0, 2));
+                iSecs = Convert.ToInt32(strTime.Substring(strTime.Length - 2, 2));
+                lNumSecs = iMins * StringUtils.kNumSecsPerMin + iSecs;
             }
 
             return lNumSecs;
