@@ -772,8 +772,8 @@ namespace MyUtils
             //  Special case: URL's
             if (strFullPath.IndexOf("://") >= 0)
             {
-                char[] strTerminator2 = new char[] { '?', '#' };
-                int iTemp = strFullPath.LastIndexOfAny(strTerminator2);
+                char[] strTerminator = new char[] { '?', '#' };
+                int iTemp = strFullPath.LastIndexOfAny(strTerminator);
                 if (iTemp >= 0)
                     iEnd = iTemp - 1;
             }
@@ -958,9 +958,9 @@ namespace MyUtils
 
         // terminates a string at the terminator specified
         // ie. "I hate sillyndra" and 'y' will give you "I hate sill"
-        public static string TerminateString(string str, char iTerminator)
+        public static string TerminateString(string str, char cTerminator)
         {
-            int iOffset = str.IndexOf(iTerminator);
+            int iOffset = str.IndexOf(cTerminator);
 
             if (iOffset >= 0)
             {
