@@ -388,8 +388,8 @@ namespace Tagging
                             if (majorVersion == 4)
                                 iFrameSize = (int)FileUtils.FromSyncsafe((uint)iFrameSize);
 
-                            byte flag1 = br.ReadByte(); // 2 bytes for a flag (not really, we don't need to pare this)
-                            byte flag2 = br.ReadByte();
+                            byte statusFlags = br.ReadByte(); // 2 bytes for a flag (not really, we don't need to pare this)
+                            byte formatFlags = br.ReadByte();
 
                             // A frame can never extend past the end of the file
                             if ((iFrameSize < 0) || (iFrameSize > fs.Length - fs.Position))
