@@ -89,8 +89,8 @@ namespace Tagging
                                 fs.Seek((long)(hdlrAtomLen - 8), SeekOrigin.Current);
 
                                 // ilst header; its items follow
-                                uint skip = FileUtils.SwapUInt32(r.ReadUInt32());
-                                uint skip2 = r.ReadUInt32();
+                                uint ilstLen = FileUtils.SwapUInt32(r.ReadUInt32());
+                                uint ilstTag = r.ReadUInt32();
 
                                 // Byte position within udta of the first item: 28 fixed header bytes
                                 // plus the handler atom length.
