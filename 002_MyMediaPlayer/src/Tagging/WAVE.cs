@@ -40,9 +40,9 @@ namespace Tagging
             FileStream fs;
             BinaryReader br;
             string chID;
-            UInt32 kSize;
-            string bType;
-            String fccListType;
+            UInt32 dwChunkSize;
+            string strFileType;
+            String fccSubChunkID;
             String strTest;
             UInt32 dwBytes;
             UInt32 subChunkSize;
@@ -57,21 +57,21 @@ namespace Tagging
                 chID = new string(br.ReadChars(4));
 
                 //Chunk datasize i.e. filesize in bytes - 8 - 4 bytes
-                kSize = br.ReadUInt32();
+                dwChunkSize = br.ReadUInt32();
 
                 //File type (WAVE) 4 bytes
-                bType = new string(br.ReadChars(4));
+                strFileType = new string(br.ReadChars(4));
 
                 //Only read the chunks of a valid wave file
-                if (chID == "RIFF" && bType == "WAVE")
+                if (chID == "RIFF" && strFileType == "WAVE")
                 {
                     while (fs.Position < fs.Length)
                     {
-                        fccListType = new string(br.ReadChars(4)).ToLower();
+                        fccSubChunkID = new string(br.ReadChars(4)).ToLower();
                         subChunkSize = br.ReadUInt32();
 
 
-                        switch (fccListType)
+                        switch (fccSubChunkID)
                         {
                             case "list":
                                 {
