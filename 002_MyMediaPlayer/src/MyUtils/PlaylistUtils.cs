@@ -74,7 +74,7 @@ namespace MyUtils
 		/// <returns>whether the format is supported for saving or not</returns>
 		public static bool SavePlaylist(Playlist ply, string strFilename)
 		{
-			bool IsSaved = false;
+			bool bSupported = false;
 			// A null playlist returns false without looking at the file name.
 			if (ply != null)
 			{
@@ -85,52 +85,52 @@ namespace MyUtils
 					case ".m4u":
 					case ".m3u8":
 						ply = new Winamp();
-						IsSaved = true;
+						bSupported = true;
 						break;
 					case ".pls":
 						ply = new PlaylistFormat();
-						IsSaved = true;
+						bSupported = true;
 						break;
 					case ".txt":
 						ply = new PlainText();
-						IsSaved = true;
+						bSupported = true;
 						break;
 					case ".b4s":
 						ply = new Winamp3();
-						IsSaved = true;
+						bSupported = true;
 						break;
 					case ".xspf":
 						ply = new XMLShareablePlaylistFormat();
-						IsSaved = true;
+						bSupported = true;
 						break;
 					case ".ram":
 						ply = new RealMedia();
-						IsSaved = true;
+						bSupported = true;
 						break;
 					case ".smi":
 					case ".smil":
 						ply = new SimpleMediaInformationList();
-						IsSaved = true;
+						bSupported = true;
 						break;
 					case ".mpcpl":
 						ply = new MediaPlayerClassicPlaylist();
-						IsSaved = true;
+						bSupported = true;
 						break;
 					case ".wpl":
 						ply = new WindowsMediaPlayer();
-						IsSaved = true;
+						bSupported = true;
 						break;
 					case ".asx":
 					case ".wax":
 					case ".wvx":
 					case ".wmx":
 						ply = new WindowsMediaRedirector();
-						IsSaved = true;
+						bSupported = true;
 						break;
 				}
 			}
 			// False when the playlist is null or the extension is not in the list.
-			return IsSaved;
+			return bSupported;
 		}
 
 		/// <summary>
