@@ -964,8 +964,7 @@ namespace MyUtils
 
             if (iOffset >= 0)
             {
-                string newStr = str.Substring(0, iOffset);
-                return newStr;
+                return str.Substring(0, iOffset);
             }
 
             return str;

@@ -186,8 +186,6 @@ namespace Tagging
                 qwObjSize = br.ReadInt64();
                 if (IsGUIDSame(arrGUID, kHeaderGUID))
                 {
-                    Int64 qwObjStart = qwObjSize;
-
                     // Read Tag
                     dwObjCount = br.ReadUInt32();
                     bReserved1 = br.ReadByte();
