@@ -45,7 +45,7 @@ namespace Tagging
 							throw new InvalidDataException( "Invalid chunk size" );
 						// Limits text reads to the bytes left in the file so a truncated chunk cannot
 						// overrun.
-						int sizeToRead = (int)Math.Min( (long)sizeOfChunk, Math.Max( 0, fs.Length - fs.Position ) );
+						int sizeToRead = (int)Math.Min( sizeOfChunk, Math.Max( 0, fs.Length - fs.Position ) );
 						switch ( fourccChunk )
 						{	
 							case "NAME":

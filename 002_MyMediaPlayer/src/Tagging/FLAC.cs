@@ -130,7 +130,7 @@ namespace Tagging
 									uint numComments = br.ReadUInt32();
 									// Stops at end of stream as well as at the declared count, so an
 									// inflated count in a truncated file cannot loop past the data.
-									for ( int n=0; n < (long)numComments && fs.Position < fs.Length; n++ )
+									for ( int n=0; n < numComments && fs.Position < fs.Length; n++ )
 									{
 										// length in bytes of comment
 										uint commentLength = br.ReadUInt32();

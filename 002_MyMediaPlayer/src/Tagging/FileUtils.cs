@@ -39,7 +39,7 @@ namespace Tagging
 						 (byte)(i >> 0x0010 & 0x00000000000000ff), (byte)(i >> 0x0018 & 0x00000000000000ff),
 						 (byte)(i >> 0x0020 & 0x00000000000000ff), (byte)(i >> 0x0028 & 0x00000000000000ff),
 						 (byte)(i >> 0x0030 & 0x00000000000000ff), (byte)(i >> 0x0038 & 0x00000000000000ff) };
-			return (long)((long)b[0] << 0x38) + ((long)b[1] << 0x30) + ((long)b[2] << 0x28) + ((long)b[3] << 0x20) +
+			return ((long)b[0] << 0x38) + ((long)b[1] << 0x30) + ((long)b[2] << 0x28) + ((long)b[3] << 0x20) +
 						 ((long)b[4] << 0x18) + ((long)b[5] << 0x10) + ((long)b[6] << 0x08) + (long)b[7];
 		}
 		/// <summary>

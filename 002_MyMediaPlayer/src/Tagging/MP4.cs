@@ -86,7 +86,7 @@ namespace Tagging
                                 uint hdlrAtomTag = r.ReadUInt32();
 
                                 // Skips the rest of the handler atom after its 8-byte header.
-                                fs.Seek((long)(hdlrAtomLen - 8), SeekOrigin.Current);
+                                fs.Seek(hdlrAtomLen - 8, SeekOrigin.Current);
 
                                 // ilst header; its items follow
                                 uint ilstLen = FileUtils.SwapUInt32(r.ReadUInt32());
