@@ -712,12 +712,12 @@ namespace Tagging
 
             // Save data to disk
             FileStream fs = null;
-            BinaryWriter brImage = null;
+            BinaryWriter bwImage = null;
             try
             {
                 fs = File.Create(strCoverFilename);
-                brImage = new BinaryWriter(fs);
-                brImage.Write(bImage);
+                bwImage = new BinaryWriter(fs);
+                bwImage.Write(bImage);
             }
             catch
             {
@@ -725,8 +725,8 @@ namespace Tagging
             }
             finally
             {
-                if (brImage != null)
-                    brImage.Close();
+                if (bwImage != null)
+                    bwImage.Close();
                 if (fs != null)
                     fs.Close();
             }
