@@ -772,8 +772,8 @@ namespace MyUtils
             //  Special case: URL's
             if (strFullPath.IndexOf("://") >= 0)
             {
-                char[] strTerminator2 = new char[] { '?', '#' };
-                int iTemp = strFullPath.LastIndexOfAny(strTerminator2);
+                char[] strTerminator = new char[] { '?', '#' };
+                int iTemp = strFullPath.LastIndexOfAny(strTerminator);
                 if (iTemp >= 0)
                     iEnd = iTemp - 1;
             }
@@ -958,14 +958,13 @@ namespace MyUtils
 
         // terminates a string at the terminator specified
         // ie. "I hate sillyndra" and 'y' will give you "I hate sill"
-        public static string TerminateString(string str, char iTerminator)
+        public static string TerminateString(string str, char cTerminator)
         {
-            int iOffset = str.IndexOf(iTerminator);
+            int iOffset = str.IndexOf(cTerminator);
 
             if (iOffset >= 0)
             {
-                string newStr = str.Substring(0, iOffset);
-                return newStr;
+                return str.Substring(0, iOffset);
             }
 
             return str;
@@ -1053,23 +1052,23 @@ namespace MyUtils
         {
             long lNumSecs = 0;
 
-            int info1, info2, info3;
+            int iHours, iMins, iSecs;
             if (strTime.IndexOf(":") < 0)
             {
                 lNumSecs = Convert.ToInt64(strTime);
             }
             else if (strTime.Length > 5)
             {
-                info1 = Convert.ToInt32(strTime.Substring(0, strTime.IndexOf(":")));
-                info2 = Convert.ToInt32(strTime.Substring(strTime.IndexOf(":") + 1, 2));
-                info3 = Convert.ToInt32(strTime.Substring(strTime.Length - 2, 2));
-                lNumSecs = info1 * StringUtils.kNumSecsPerHour + info2 * StringUtils.kNumSecsPerMin + info3;
+                iHours = Convert.ToInt32(strTime.Substring(0, strTime.IndexOf(":")));
+                iMins = Convert.ToInt32(strTime.Substring(strTime.IndexOf(":") + 1, 2));
+                iSecs = Convert.ToInt32(strTime.Substring(strTime.Length - 2, 2));
+                lNumSecs = iHours * StringUtils.kNumSecsPerHour + iMins * StringUtils.kNumSecsPerMin + iSecs;
             }
             else
             {
-                info2 = Convert.ToInt32(strTime.Substring(0, 2));
-                info3 = Convert.ToInt32(strTime.Substring(strTime.Length - 2, 2));
-                lNumSecs = info2 * StringUtils.kNumSecsPerMin + info3;
+                iMins = Convert.ToInt32(strTime.Substring(0, 2));
+                iSecs = Convert.ToInt32(strTime.Substring(strTime.Length - 2, 2));
+                lNumSecs = iMins * StringUtils.kNumSecsPerMin + iSecs;
             }
 
             return lNumSecs;

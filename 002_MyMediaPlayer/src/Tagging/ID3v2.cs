@@ -388,8 +388,8 @@ namespace Tagging
                             if (majorVersion == 4)
                                 iFrameSize = (int)FileUtils.FromSyncsafe((uint)iFrameSize);
 
-                            byte flag1 = br.ReadByte(); // 2 bytes for a flag (not really, we don't need to pare this)
-                            byte flag2 = br.ReadByte();
+                            byte statusFlags = br.ReadByte(); // 2 bytes for a flag (not really, we don't need to pare this)
+                            byte formatFlags = br.ReadByte();
 
                             // A frame can never extend past the end of the file
                             if ((iFrameSize < 0) || (iFrameSize > fs.Length - fs.Position))
@@ -712,12 +712,12 @@ namespace Tagging
 
             // Save data to disk
             FileStream fs = null;
-            BinaryWriter brImage = null;
+            BinaryWriter bwImage = null;
             try
             {
                 fs = File.Create(strCoverFilename);
-                brImage = new BinaryWriter(fs);
-                brImage.Write(bImage);
+                bwImage = new BinaryWriter(fs);
+                bwImage.Write(bImage);
             }
             catch
             {
@@ -725,8 +725,8 @@ namespace Tagging
             }
             finally
             {
-                if (brImage != null)
-                    brImage.Close();
+                if (bwImage != null)
+                    bwImage.Close();
                 if (fs != null)
                     fs.Close();
             }

@@ -86,11 +86,11 @@ namespace Tagging
                                 uint hdlrAtomTag = r.ReadUInt32();
 
                                 // Skips the rest of the handler atom after its 8-byte header.
-                                fs.Seek((long)(hdlrAtomLen - 8), SeekOrigin.Current);
+                                fs.Seek(hdlrAtomLen - 8, SeekOrigin.Current);
 
                                 // ilst header; its items follow
-                                uint skip = FileUtils.SwapUInt32(r.ReadUInt32());
-                                uint skip2 = r.ReadUInt32();
+                                uint ilstLen = FileUtils.SwapUInt32(r.ReadUInt32());
+                                uint ilstTag = r.ReadUInt32();
 
                                 // Byte position within udta of the first item: 28 fixed header bytes
                                 // plus the handler atom length.
