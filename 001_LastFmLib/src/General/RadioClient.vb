@@ -169,8 +169,6 @@ Public Class RadioClient
         ' Each stream uses its own connection, which is not kept open for reuse.
         req.KeepAlive = False
         req.SendChunked = False
-        Dim reqstr As String = "Cookie: session=" & m_user.Api10SessionId.HexString & _
-            vbCrLf & "User-Agent: Last.fm Client 1.5.1.30182 (Windows)" & vbCrLf & "Host: " & loc.Host & vbCrLf & "Connection: Keep(-Alive)" & vbCrLf
 
         Dim resp As HttpWebResponse
         Try
