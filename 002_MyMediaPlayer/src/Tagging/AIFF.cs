@@ -24,7 +24,7 @@ namespace Tagging
 			FileStream fs = File.OpenRead( Filename );
 			// Chunk IDs are read through this reader as characters, and IDs such as "(c) " only
 			// match when every byte maps to one character.
-			BinaryReader br = new BinaryReader( fs, System.Text.Encoding.GetEncoding( "iso-8859-1" ) );
+			BinaryReader br = new BinaryReader( fs, FileUtils.Latin1 );
 
 			try
 			{

@@ -7,6 +7,10 @@ namespace Tagging
 	class FileUtils
 	{
 		/// <summary>
+		/// Latin-1: one char a byte, as the tag readers take their four-character ids and 8-bit texts.
+		/// </summary>
+		public static readonly Encoding Latin1 = Encoding.GetEncoding("iso-8859-1");
+		/// <summary>
 		/// Reverses byte order. For example, 0x1234 becomes 0x3412.
 		/// </summary>
 		public static ushort SwapUInt16(ushort uinteger)

@@ -509,7 +509,7 @@ namespace Tagging
                                 switch ((TextEncoding)encoding)
                                 {
                                     case TextEncoding.Latin1:
-                                        brComment = new BinaryReader(fs, System.Text.Encoding.GetEncoding("iso-8859-1"));
+                                        brComment = new BinaryReader(fs, FileUtils.Latin1);
   
                                         desc = FileUtils.ReadTerminatedString(brComment);
                                         strComments = new string(brComment.ReadChars(iFrameSize - desc.Length - 4 - 1));
@@ -549,7 +549,7 @@ namespace Tagging
                                 switch ((TextEncoding)encoding)
                                 {
                                     case TextEncoding.Latin1:
-                                        brPicture = new BinaryReader(fs, System.Text.Encoding.GetEncoding("iso-8859-1"));
+                                        brPicture = new BinaryReader(fs, FileUtils.Latin1);
 
                                         mimeType = FileUtils.ReadTerminatedString(brPicture);
                                         picType = br.ReadByte();
@@ -675,7 +675,7 @@ namespace Tagging
             {
                 
                 case TextEncoding.Latin1:
-                    brString = new BinaryReader(fs, System.Text.Encoding.GetEncoding("iso-8859-1"));
+                    brString = new BinaryReader(fs, FileUtils.Latin1);
                     result = new string(brString.ReadChars(count));
                     break;
                 

@@ -38,7 +38,7 @@ namespace Tagging
             FileStream fs = System.IO.File.OpenRead(Filename);
             // Latin-1 gives one char per byte, so the four-character atom names read as written
             // (© is 0xA9); tag texts are UTF-8 and are decoded from their bytes.
-            BinaryReader r = new BinaryReader(fs, Encoding.GetEncoding("iso-8859-1"));
+            BinaryReader r = new BinaryReader(fs, FileUtils.Latin1);
 
             try
             {

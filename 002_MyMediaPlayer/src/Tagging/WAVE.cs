@@ -49,7 +49,7 @@ namespace Tagging
 
 
             fs = File.OpenRead(Filename);
-            br = new BinaryReader(fs, Encoding.GetEncoding("iso-8859-1"));
+            br = new BinaryReader(fs, FileUtils.Latin1);
 
             try
             {
