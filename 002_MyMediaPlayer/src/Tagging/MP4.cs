@@ -115,26 +115,26 @@ namespace Tagging
                                     switch (ilstAtomTag.ToLower())
                                     {
                                         case "©alb":
-                                            strAlbum = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
+                                            strAlbum = ReadPayloadText(r, fs, dataAtomLen);
                                             break;
                                         case "©art":
-                                            strArtist = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
+                                            strArtist = ReadPayloadText(r, fs, dataAtomLen);
                                             break;
                                         case "aart":
-                                            strAlbumArtist = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
+                                            strAlbumArtist = ReadPayloadText(r, fs, dataAtomLen);
                                             break;
                                         case "©cmt":
-                                            strComments = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
+                                            strComments = ReadPayloadText(r, fs, dataAtomLen);
                                             break;
                                         case "©day":
                                             // The year leads a date such as "2004-05-01".
-                                            Int32.TryParse(MyUtils.StringUtils.GetFirstInteger(Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)))), out iYear);
+                                            Int32.TryParse(MyUtils.StringUtils.GetFirstInteger(ReadPayloadText(r, fs, dataAtomLen)), out iYear);
                                             break;
                                         case "©nam":
-                                            strTitle = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
+                                            strTitle = ReadPayloadText(r, fs, dataAtomLen);
                                             break;
                                         case "©gen":
-                                            strGenre = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
+                                            strGenre = ReadPayloadText(r, fs, dataAtomLen);
                                             break;
                                         case "trkn": //Track $x of $y, as 16 bit numbers after 2 empty bytes
                                             iTrackNum = (int)FileUtils.SwapUInt32(r.ReadUInt32());
@@ -147,22 +147,22 @@ namespace Tagging
                                             fs.Seek(dataAtomLen - 16 - 6, SeekOrigin.Current);
                                             break;
                                         case "©wrt":
-                                            strComposer = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
+                                            strComposer = ReadPayloadText(r, fs, dataAtomLen);
                                             break;
                                         case "©too":
-                                            strEncodedBy = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
+                                            strEncodedBy = ReadPayloadText(r, fs, dataAtomLen);
                                             break;
                                         case "tmpo":
                                             iBPM = FileUtils.SwapUInt16(r.ReadUInt16());
                                             break;
                                         case "cprt":
-                                            strCopyright = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
+                                            strCopyright = ReadPayloadText(r, fs, dataAtomLen);
                                             break;
                                         case "desc":
-                                            strDescription = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
+                                            strDescription = ReadPayloadText(r, fs, dataAtomLen);
                                             break;
                                         case "©lyr":
-                                            strLyrics = Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
+                                            strLyrics = ReadPayloadText(r, fs, dataAtomLen);
                                             break;
                                         case "covr":
                                             int coverLen = GetPayloadLength(fs, dataAtomLen);
@@ -226,6 +226,14 @@ namespace Tagging
                 r.Close();
                 fs.Close();
             }
+        }
+
+        /// <summary>
+        /// A text payload, which MP4 tags keep as UTF-8.
+        /// </summary>
+        private static string ReadPayloadText(BinaryReader r, FileStream fs, uint dataAtomLen)
+        {
+            return Encoding.UTF8.GetString(r.ReadBytes(GetPayloadLength(fs, dataAtomLen)));
         }
 
         /// <summary>
