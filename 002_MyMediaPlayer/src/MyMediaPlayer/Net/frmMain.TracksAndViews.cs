@@ -31,9 +31,7 @@ namespace MyMediaPlayer.Net
                     MP4 tagMP4 = (MP4)tag;
 
                     TrackDataClassesDataContext dataContext = new TrackDataClassesDataContext();
-                    // A track counts as already in the library when a row has the same title,
-                    // artist and album.
-                    Track track = dataContext.Tracks.SingleOrDefault(t => t.Title == tagMP4.Title && t.Artist == tagMP4.Artist && t.Album == tagMP4.Album);
+                    Track track = FindLibraryTrack(dataContext, tag);
 
                     if (track == null)
                     {
@@ -97,7 +95,7 @@ namespace MyMediaPlayer.Net
                     ID3v2 tagID3v2 = (ID3v2)tag;
 
                     TrackDataClassesDataContext dataContext = new TrackDataClassesDataContext();
-                    Track track = dataContext.Tracks.SingleOrDefault(t => t.Title == tagID3v2.Title && t.Artist == tagID3v2.Artist && t.Album == tagID3v2.Album);
+                    Track track = FindLibraryTrack(dataContext, tag);
 
                     if (track == null)
                     {
@@ -142,7 +140,7 @@ namespace MyMediaPlayer.Net
                     APE tagAPE = (APE)tag;
 
                     TrackDataClassesDataContext dataContext = new TrackDataClassesDataContext();
-                    Track track = dataContext.Tracks.SingleOrDefault(t => t.Title == tagAPE.Title && t.Artist == tagAPE.Artist && t.Album == tagAPE.Album);
+                    Track track = FindLibraryTrack(dataContext, tag);
 
                     if (track == null)
                     {
@@ -179,7 +177,7 @@ namespace MyMediaPlayer.Net
                 else
                 {
                     TrackDataClassesDataContext dataContext = new TrackDataClassesDataContext();
-                    Track track = dataContext.Tracks.SingleOrDefault(t => t.Title == tag.Title && t.Artist == tag.Artist && t.Album == tag.Album);
+                    Track track = FindLibraryTrack(dataContext, tag);
 
                     if (track == null)
                     {
@@ -208,6 +206,15 @@ namespace MyMediaPlayer.Net
                     }
                 }
             }
+        }
+
+        /// <summary>
+        /// The library's row with the tag's title, artist and album, or null: a track counts as
+        /// already in the library when a row has the same title, artist and album.
+        /// </summary>
+        private static Track FindLibraryTrack(TrackDataClassesDataContext dataContext, Tag tag)
+        {
+            return dataContext.Tracks.SingleOrDefault(t => t.Title == tag.Title && t.Artist == tag.Artist && t.Album == tag.Album);
         }
 
         private static string GetCoverArtPath (string strAlbum)
