@@ -71,15 +71,19 @@ namespace MyMediaPlayer.Net.Tests
             string strCopy = WriteMp3(Path.Combine(strFolder, "copy.mp3"), "Same", "Ann");
             // the same title by another artist is another song
             string strOther = WriteMp3(Path.Combine(strFolder, "other.mp3"), "Same", "Bo");
+            // a tag without an album matches a row without one
+            string strNoAlbum = WriteMp3(Path.Combine(strFolder, "noalbum.mp3"), "Same", "Ann", null);
 
             using (frmMain frm = new frmMain())
             {
                 Call(frm, "AddTrackToLibrary", strFirst);
                 Call(frm, "AddTrackToLibrary", strCopy);
                 Call(frm, "AddTrackToLibrary", strOther);
+                Call(frm, "AddTrackToLibrary", strNoAlbum);
+                Call(frm, "AddTrackToLibrary", strNoAlbum);
 
-                Assert.Equal(new[] { strFirst, strOther }, new TrackDataClassesDataContext().Tracks.Select(t => t.Filename).ToList().OrderBy(s => s));
-                Assert.Equal(2, Field(frm, "iCurrentFilesToLibrary"));
+                Assert.Equal(new[] { strFirst, strNoAlbum, strOther }, new TrackDataClassesDataContext().Tracks.Select(t => t.Filename).ToList().OrderBy(s => s));
+                Assert.Equal(3, Field(frm, "iCurrentFilesToLibrary"));
             }
         }
 
@@ -198,12 +202,13 @@ namespace MyMediaPlayer.Net.Tests
         }
 
         /// <summary>
-        /// An MP3 of silent frames behind an ID3v2.3 tag with title, artist and album.
+        /// An MP3 of silent frames behind an ID3v2.3 tag with title, artist and album; a null album
+        /// leaves out its frame.
         /// </summary>
-        private static string WriteMp3(string strFile, string strTitle, string strArtist)
+        private static string WriteMp3(string strFile, string strTitle, string strArtist, string strAlbum = "Album")
         {
             MemoryStream tag = new MemoryStream();
-            foreach (string[] frame in new[] { new[] { "TIT2", strTitle }, new[] { "TPE1", strArtist }, new[] { "TALB", "Album" } })
+            foreach (string[] frame in new[] { new[] { "TIT2", strTitle }, new[] { "TPE1", strArtist }, new[] { "TALB", strAlbum } }.Where(f => f[1] != null))
             {
                 byte[] text = Encoding.ASCII.GetBytes("\0" + frame[1]);
                 tag.Write(Encoding.ASCII.GetBytes(frame[0]), 0, 4);

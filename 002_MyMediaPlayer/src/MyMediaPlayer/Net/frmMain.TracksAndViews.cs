@@ -210,11 +210,12 @@ namespace MyMediaPlayer.Net
 
         /// <summary>
         /// The library's row with the tag's title, artist and album, or null: a track counts as
-        /// already in the library when a row has the same title, artist and album.
+        /// already in the library when a row has the same title, artist and album, where a field
+        /// that the tag leaves empty (null) matches a row whose field is empty too.
         /// </summary>
         private static Track FindLibraryTrack(TrackDataClassesDataContext dataContext, Tag tag)
         {
-            return dataContext.Tracks.SingleOrDefault(t => t.Title == tag.Title && t.Artist == tag.Artist && t.Album == tag.Album);
+            return dataContext.Tracks.SingleOrDefault(t => Equals(t.Title, tag.Title) && Equals(t.Artist, tag.Artist) && Equals(t.Album, tag.Album));
         }
 
         private static string GetCoverArtPath (string strAlbum)
