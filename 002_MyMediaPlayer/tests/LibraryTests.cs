@@ -169,7 +169,8 @@ namespace MyMediaPlayer.Net.Tests
         }
 
         /// <summary>
-        /// Runs the import on the form's worker, as its menu item does, and waits for its end.
+        /// Runs the import on the form's worker, as its menu item does, and waits for its end. The
+        /// worker's progress and end are run here, on the form's thread, as its message loop would.
         /// </summary>
         private static void Import(frmMain frm, string strImport)
         {
@@ -177,15 +178,14 @@ namespace MyMediaPlayer.Net.Tests
             bool bDone = false;
             Exception error = null;
             RunWorkerCompletedEventHandler handler = (sender, e) => { error = e.Error; bDone = true; };
+            SynchronizationContext context = SynchronizationContext.Current;
+            PostedCalls calls = new PostedCalls();
 
             wrk.RunWorkerCompleted += handler;
+            SynchronizationContext.SetSynchronizationContext(calls);
             wrk.RunWorkerAsync(strImport);
-            DateTime dtEnd = DateTime.Now.AddSeconds(30);
-            while (!bDone && DateTime.Now < dtEnd)
-            {
-                Application.DoEvents();
-                Thread.Sleep(10);
-            }
+            SynchronizationContext.SetSynchronizationContext(context);
+            calls.RunUntil(() => bDone);
             wrk.RunWorkerCompleted -= handler;
             Assert.True(bDone);
             Assert.Null(error);

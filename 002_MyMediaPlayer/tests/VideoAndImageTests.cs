@@ -147,12 +147,16 @@ namespace MyMediaPlayer.Net.Tests
         {
             ImageDownloadManager downloads = new ImageDownloadManager();
             AsyncCompletedEventArgs args = null;
-            ManualResetEvent evtFinished = new ManualResetEvent(false);
-            downloads.DownloadFinished += (sender, e) => { args = e; evtFinished.Set(); };
+            downloads.DownloadFinished += (sender, e) => args = e;
+            SynchronizationContext context = SynchronizationContext.Current;
+            PostedCalls calls = new PostedCalls();
 
+            SynchronizationContext.SetSynchronizationContext(calls);
             downloads.Add(new Uri(Path.Combine(strDir, "missing.jpg")).AbsoluteUri, Path.Combine(strDir, "photo.jpg"));
+            SynchronizationContext.SetSynchronizationContext(context);
+            calls.RunUntil(() => args != null);
 
-            Assert.True(evtFinished.WaitOne(10000));
+            Assert.NotNull(args);
             Assert.NotNull(args.Error);
         }
     }
