@@ -178,13 +178,10 @@ namespace MyMediaPlayer.Net.Tests
             bool bDone = false;
             Exception error = null;
             RunWorkerCompletedEventHandler handler = (sender, e) => { error = e.Error; bDone = true; };
-            SynchronizationContext context = SynchronizationContext.Current;
             PostedCalls calls = new PostedCalls();
 
             wrk.RunWorkerCompleted += handler;
-            SynchronizationContext.SetSynchronizationContext(calls);
-            wrk.RunWorkerAsync(strImport);
-            SynchronizationContext.SetSynchronizationContext(context);
+            calls.Start(() => wrk.RunWorkerAsync(strImport));
             calls.RunUntil(() => bDone);
             wrk.RunWorkerCompleted -= handler;
             Assert.True(bDone);

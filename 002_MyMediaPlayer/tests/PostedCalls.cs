@@ -11,11 +11,29 @@ namespace MyMediaPlayer.Net.Tests
     /// </summary>
     internal class PostedCalls : SynchronizationContext
     {
-        public readonly BlockingCollection<Action> Calls = new BlockingCollection<Action>();
+        private readonly BlockingCollection<Action> calls = new BlockingCollection<Action>();
 
         public override void Post(SendOrPostCallback d, object state)
         {
-            Calls.Add(() => d(state));
+            calls.Add(() => d(state));
+        }
+
+        /// <summary>
+        /// Runs start with this as the thread's context, so that what start begins posts its calls
+        /// here, and then gives the thread its own context back.
+        /// </summary>
+        public void Start(Action start)
+        {
+            SynchronizationContext context = Current;
+            SetSynchronizationContext(this);
+            try
+            {
+                start();
+            }
+            finally
+            {
+                SetSynchronizationContext(context);
+            }
         }
 
         /// <summary>
@@ -25,7 +43,7 @@ namespace MyMediaPlayer.Net.Tests
         public void RunUntil(Func<bool> bDone)
         {
             Action call;
-            while (!bDone() && Calls.TryTake(out call, 30000))
+            while (!bDone() && calls.TryTake(out call, 30000))
                 call();
         }
     }

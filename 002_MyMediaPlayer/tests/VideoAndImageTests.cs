@@ -148,12 +148,9 @@ namespace MyMediaPlayer.Net.Tests
             ImageDownloadManager downloads = new ImageDownloadManager();
             AsyncCompletedEventArgs args = null;
             downloads.DownloadFinished += (sender, e) => args = e;
-            SynchronizationContext context = SynchronizationContext.Current;
             PostedCalls calls = new PostedCalls();
 
-            SynchronizationContext.SetSynchronizationContext(calls);
-            downloads.Add(new Uri(Path.Combine(strDir, "missing.jpg")).AbsoluteUri, Path.Combine(strDir, "photo.jpg"));
-            SynchronizationContext.SetSynchronizationContext(context);
+            calls.Start(() => downloads.Add(new Uri(Path.Combine(strDir, "missing.jpg")).AbsoluteUri, Path.Combine(strDir, "photo.jpg")));
             calls.RunUntil(() => args != null);
 
             Assert.NotNull(args);
